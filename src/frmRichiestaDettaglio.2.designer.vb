@@ -1,0 +1,67 @@
+Partial Class frmRichiestaDettaglio
+    Inherits System.Windows.Forms.Form
+
+    Protected WithEvents Panel As Janus.Windows.EditControls.UIGroupBox
+    Friend WithEvents cmdAnnulla As Janus.Windows.EditControls.UIButton
+    Friend WithEvents cmdOK As Janus.Windows.EditControls.UIButton
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents panDatiIdentificativi As Janus.Windows.EditControls.UIGroupBox
+    Friend WithEvents labCodiceAOO As System.Windows.Forms.Label
+    Friend WithEvents labDenominazione As System.Windows.Forms.Label
+    Friend WithEvents labCodiceAmministrazione As System.Windows.Forms.Label
+    Friend WithEvents labIdentificativoSUAP As System.Windows.Forms.Label
+    Friend WithEvents panPratica As Janus.Windows.EditControls.UIGroupBox
+    Friend WithEvents labNumeroProtocollo As System.Windows.Forms.Label
+    Friend WithEvents labDataProtocollo As System.Windows.Forms.Label
+    Friend WithEvents labCodiceIstanza As System.Windows.Forms.Label
+    Friend WithEvents txtNumeroProtocollo As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents txtDataProtocollo As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents txtCodiceAOO As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents txtDenominazione As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents txtCodiceAmministrazione As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents txtCodiceIstanza As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents panImpresa As Janus.Windows.EditControls.UIGroupBox
+    Friend WithEvents txtImpresaIndirizzo As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labImpresaIndirizzo As System.Windows.Forms.Label
+    Friend WithEvents txtImpresaDenominazione As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents txtImpresaCodiceFiscale As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labImpresaCodiceFiscale As System.Windows.Forms.Label
+    Friend WithEvents labImpresaDenominazione As System.Windows.Forms.Label
+    Friend WithEvents txtOggetto As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labOggetto As System.Windows.Forms.Label
+    Friend WithEvents txtImpresaPartitaIVA As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labImpresaPartitaIVA As System.Windows.Forms.Label
+    Friend WithEvents panLegale As Janus.Windows.EditControls.UIGroupBox
+    Friend WithEvents txtLegaleNome As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labLegaleNome As System.Windows.Forms.Label
+    Friend WithEvents txtLegaleCognome As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labLegaleCognome As System.Windows.Forms.Label
+    Friend WithEvents txtLegaleCodiceFiscale As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labLegaleCodiceFiscale As System.Windows.Forms.Label
+    Friend WithEvents panRegistrazione1 As Janus.Windows.EditControls.UIGroupBox
+    Friend WithEvents labZIPFile As System.Windows.Forms.Label
+    Friend WithEvents txtZIPFile As Janus.Windows.GridEX.EditControls.EditBox
+    Protected WithEvents cmdZIPFile As Janus.Windows.EditControls.UIButton
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents panEntiDestinatari As Janus.Windows.EditControls.UIGroupBox
+    Friend WithEvents GridEntiDestinatari As Janus.Windows.GridEX.GridEX
+    Friend WithEvents txtCodicePratica As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labCodicePratica As System.Windows.Forms.Label
+    Friend WithEvents txtCodiceMUTA As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labCodiceMUTA As System.Windows.Forms.Label
+    Friend WithEvents cmdHelp As Janus.Windows.EditControls.UIButton
+    Friend WithEvents panIntegrazione As Janus.Windows.EditControls.UIGroupBox
+    Protected WithEvents cmdAllegatiIntegrazioneDel As Janus.Windows.EditControls.UIButton
+    Friend WithEvents GridAllegatiIntegrazione As Janus.Windows.GridEX.GridEX
+    Protected WithEvents cmdAllegatiIntegrazioneAdd As Janus.Windows.EditControls.UIButton
+    Friend WithEvents txtCodiceIntegrazione As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents labCodiceIntegrazione As System.Windows.Forms.Label
+    Friend WithEvents labTipoCooperazione As System.Windows.Forms.Label
+    Friend WithEvents cboTipoCooperazione As Janus.Windows.EditControls.UIComboBox
+    Friend WithEvents labComune As System.Windows.Forms.Label
+    Friend WithEvents txtComune As Janus.Windows.GridEX.EditControls.EditBox
+    Friend WithEvents panRegistrazione2 As Janus.Windows.EditControls.UIGroupBox
+    Protected WithEvents cmdRiepilogoSUEDel As Janus.Windows.EditControls.UIButton
+
+End Class
