@@ -21,7 +21,7 @@ Friend Module Ambiente
 
     Public ReadOnly ConnectionString As String = "Host=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("PGPORT"), "55432") & ";Username=postgres;Database=solo1"
     Public ReadOnly Radice As String = TrovaRadice()
-    Public ReadOnly Muta As MUTA.MutaServer = AvviaMuta()
+    Public Muta As MUTA.MutaServer
     Public Cartella As String
 
     Private Function TrovaRadice() As String
@@ -50,10 +50,12 @@ Friend Module Ambiente
     End Property
 
     ''' <summary>
-    ''' Reloads the sample database and documents, saves the plug-in's settings (the MUTA stand-in and
+    ''' Starts a new MUTA stand-in, reloads the sample database and documents, saves the plug-in's settings (the MUTA stand-in and
     ''' an office for Milano) and returns the plug-in as the host joins it.
     ''' </summary>
     Public Function Prepara(Optional praticaCompleta As Boolean = False) As PluginAUA
+        If Muta IsNot Nothing Then Muta.Stop()
+        Muta = AvviaMuta()
         Using conn As New NpgsqlConnection(ConnectionString)
             conn.Open()
             Using cmd As New NpgsqlCommand(File.ReadAllText(Path.Combine(Radice, "stubs", "db", "schema.sql")) & File.ReadAllText(Path.Combine(Radice, "stubs", "db", "data.sql")), conn)
@@ -94,6 +96,11 @@ Friend Module Ambiente
     ''' <summary>The command with that text, from the plug-in's menus.</summary>
     Public Function Comando(plugin As PluginAUA, testo As String) As PluginCommand
         Return plugin.Menus.SelectMany(Function(m) m.Command.ChildCommands).First(Function(c) c.Text = testo)
+    End Function
+
+    ''' <summary>A button of the form by name, for those the form keeps Protected.</summary>
+    Public Function Pulsante(form As Form, nome As String) As Button
+        Return DirectCast(form.Controls.Find(nome, True)(0), Button)
     End Function
 
     ''' <summary>The practice's parameters by bookmark, read straight from the database.</summary>

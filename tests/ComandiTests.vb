@@ -53,4 +53,246 @@ Public Class ComandiTests
         Assert.False(File.Exists(Path.Combine(AreaIstanza1, "Invio MUTA", codice & ".SUAP.XML")))
     End Sub
 
+    ''' <summary>Registers practice 1 through the Registrazione command and returns its practice code.</summary>
+    Private Function Registra(plugin As PluginAUA) As String
+        Dim copione As New Copione()
+        copione.Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdOK.PerformClick(), Function(f) f.cmdOK.Enabled).
+            Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+        Assert.True(copione.Esegui(Comando(plugin, "Registrazione..."), 1))
+        Return Parametri(1)("codice_pratica")
+    End Function
+
+    <Fact>
+    Public Sub RegistrazioneConArchivioCompletoNeControllaIlNomeELoInvia()
+        Dim plugin As PluginAUA = Prepara(praticaCompleta:=True)
+        Dim archivio As String = Path.Combine(AreaIstanza1, "01234567890-12112026-1015.zip")
+        Dim copione As New Copione()
+        copione.Quando(Of frmRichiestaDettaglio)(
+            Sub(f)
+                f.txtZIPFile.Text = "pratica.zip"
+                f.txtZIPFile.Tag = Path.Combine(AreaIstanza1, "pratica.zip")
+                f.cmdOK.PerformClick()
+            End Sub, Function(f) f.cmdOK.Enabled).
+            Quando(Of frmRichiestaDettaglio)(
+            Sub(f)
+                f.txtZIPFile.Text = "01234567890-12112026-1015.zip"
+                f.txtZIPFile.Tag = archivio
+                f.cmdOK.PerformClick()
+            End Sub, Function(f) copione.Messaggi.Count = 1).
+            Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+
+        Assert.True(copione.Esegui(Comando(plugin, "Registrazione..."), 1))
+
+        Assert.Equal("I seguenti dati sono mancanti o errati:" & vbCrLf & " - Il nome del file con l'archivio pratica completa non è nel formato ""CF-GGMMAAAA-HHMM""", copione.Messaggi(0))
+        Assert.Equal("Comunicazione effettuata con successo.", copione.Messaggi(1))
+        Assert.Equal("01234567890-12112026-1015", Parametri(1)("codice_pratica"))
+        Assert.Equal("MUTA-0000001", Parametri(1)("codice_muta"))
+    End Sub
+
+    <Fact>
+    Public Sub IComandiSullIstanzaControllanoComuneEnteERegistrazione()
+        Dim plugin As PluginAUA = Prepara()
+        Dim casi = {
+            ("Registrazione...", 2, "Non è definito il comune dell'istanza 'AUA-2026-002'"),
+            ("Registrazione...", 5, "Il comune 'B157' dell'istanza 'AUA-2026-005' non è stato configurato"),
+            ("Registrazione...", 4, "L'istanza 'AUA-2026-004' è già stata registrata:" & vbCrLf & "Codice pratica = 01234567890-02112026-0900" & vbCrLf & "Codice AUA = MUTA-0000099"),
+            ("Integrazione/Parere...", 1, "L'istanza 'AUA-2026-001' non è stata registrata"),
+            ("Chiusura...", 1, "L'istanza 'AUA-2026-001' non è stata registrata")}
+        For Each caso In casi
+            Dim copione As New Copione()
+            Assert.False(copione.Esegui(Comando(plugin, caso.Item1), caso.Item2))
+            Assert.Equal({caso.Item3}, copione.Messaggi)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub IlDettaglioDiUnIstanzaIncompletaElencaIDatiMancantiENonInvia()
+        Dim plugin As PluginAUA = Prepara()
+        Dim invioAbilitato As Boolean = True
+        Dim copione As New Copione()
+        copione.Quando(Of frmRichiestaDettaglio)(
+            Sub(f)
+                invioAbilitato = f.cmdOK.Enabled
+                f.cmdAnnulla.PerformClick()
+            End Sub, Function(f) copione.Messaggi.Count > 0)
+
+        Assert.False(copione.Esegui(Comando(plugin, "Registrazione..."), 3))
+
+        Assert.False(invioAbilitato)
+        Assert.Equal("I seguenti dati sono mancanti o errati:" & vbCrLf & String.Join(vbNewLine,
+            " - Non è definito il parametro 'codice_integrazione' dell'istanza",
+            " - Oggetto della pratica è un dato obbligatorio",
+            " - Numero protocollo della pratica è un dato obbligatorio",
+            " - Data protocollo della pratica è un dato obbligatorio",
+            " - Il primo intestatario della pratica non è definito",
+            " - Il legale rappresentante del primo intestatario della pratica non è definito"), Assert.Single(copione.Messaggi))
+    End Sub
+
+    <Fact>
+    Public Sub IntegrazioneAlternaRichiestaERispostaEAltroChiedeUnAllegato()
+        Dim plugin As PluginAUA = Prepara()
+        Registra(plugin)
+        Dim offerti As New List(Of String)
+        Dim allegato As String = Path.Combine(AreaIstanza1, "Allegati", "Relazione tecnica.pdf")
+        For Each altro As Boolean In {False, False, True}
+            Dim copione As New Copione()
+            copione.Quando(Of frmRichiestaDettaglio)(
+                Sub(f)
+                    offerti.Add(CStr(Brividor.Solo1.Core.ComboSelectedItemValue(f.cboTipoCooperazione)))
+                    If altro Then f.cboTipoCooperazione.SelectedIndex = 1
+                    f.cmdOK.PerformClick()
+                End Sub, Function(f) f.cmdOK.Enabled)
+            If altro Then
+                copione.Quando(Of frmRichiestaDettaglio)(
+                    Sub(f)
+                        f.GridAllegatiIntegrazione.AddItem(New Object() {allegato, "Relazione tecnica.pdf", ""})
+                        f.cmdOK.PerformClick()
+                    End Sub, Function(f) copione.Messaggi.Count = 1)
+            End If
+            copione.Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+            Assert.True(copione.Esegui(Comando(plugin, "Integrazione/Parere..."), 1))
+            If altro Then Assert.Equal("I seguenti dati sono mancanti o errati:" & vbNewLine & " - Nessun allegato definito", copione.Messaggi(0))
+            Assert.Equal("Comunicazione effettuata con successo.", copione.Messaggi.Last())
+        Next
+
+        Assert.Equal({"richiesta-integrazione", "integrazione-documentale", "richiesta-integrazione"}, offerti)
+        Assert.Matches("^INT\d{7}, RINT\d{7}, DOC\d{7}$", Parametri(1)("codice_integrazione"))
+        Assert.Equal(4, Parametri(1)("interoperabilita").Split("~"c).Length)
+    End Sub
+
+    <Fact>
+    Public Sub ChiusuraChiedeUnAllegatoFirmatoEChiudeLaPratica()
+        Dim plugin As PluginAUA = Prepara()
+        Registra(plugin)
+        Dim copione As New Copione()
+        copione.Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdOK.PerformClick(), Function(f) f.cmdOK.Enabled).
+            Quando(Of frmRichiestaDettaglio)(
+            Sub(f)
+                f.GridAllegatiIntegrazione.AddItem(New Object() {Path.Combine(AreaIstanza1, "Allegati", "Relazione tecnica.pdf"), "Relazione tecnica.pdf", ""})
+                f.cmdOK.PerformClick()
+            End Sub, Function(f) copione.Messaggi.Count = 1).
+            Quando(Of frmRichiestaDettaglio)(
+            Sub(f)
+                f.GridAllegatiIntegrazione.AddItem(New Object() {Path.Combine(AreaIstanza1, "Allegati", "Provvedimento AUA.pdf.p7m"), "Provvedimento AUA.pdf.p7m", "Provvedimento"})
+                f.cmdOK.PerformClick()
+            End Sub, Function(f) copione.Messaggi.Count = 2).
+            Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+
+        Assert.True(copione.Esegui(Comando(plugin, "Chiusura..."), 1))
+
+        Assert.Equal({"I seguenti dati sono mancanti o errati:" & vbNewLine & " - Nessun allegato definito",
+                      "I seguenti dati sono mancanti o errati:" & vbNewLine & " - Deve essere allegato almeno un file 'P7M'",
+                      "Comunicazione effettuata con successo."}, copione.Messaggi)
+        Assert.EndsWith("|Chiusura|COMUNICAZIONE_RICEVUTA|Pratica chiusa: AUTORIZZATA", Parametri(1)("interoperabilita"))
+    End Sub
+
+    <Fact>
+    Public Sub UnaRichiestaRifiutataMostraESalvaLEsitoELasciaRiprovare()
+        Dim plugin As PluginAUA = Prepara()
+        Dim riprovabile As Boolean = False
+        Dim copione As New Copione()
+        copione.Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdOK.PerformClick(), Function(f) f.cmdOK.Enabled).
+            Quando(Of frmRichiestaDettaglio)(
+            Sub(f)
+                riprovabile = f.cmdOK.Visible AndAlso f.cmdAnnulla.Text = "Annulla"
+                f.cmdAnnulla.PerformClick()
+            End Sub, Function(f) copione.Messaggi.Count = 1)
+
+        Assert.False(copione.Esegui(Comando(plugin, "Integrazione/Parere..."), 4))
+
+        Assert.True(riprovabile)
+        Assert.Equal("Si è verificato un problema nella chiamata al servizio web di MUTA:" & vbCrLf & "Esito: PRATICA_SCONOSCIUTA" & vbCrLf &
+                     "Descrizione: Pratica non registrata in MUTA" & vbCrLf & "Nota: 01234567890-02112026-0900", copione.Messaggi(0))
+        Assert.EndsWith("|Integrazione|PRATICA_SCONOSCIUTA|Pratica non registrata in MUTA", Parametri(4)("interoperabilita"))
+        Assert.Equal("", Parametri(4)("codice_integrazione"))
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguraMostraLeImpostazioniEConfermaLeSalva()
+        Dim plugin As PluginAUA = Prepara()
+        Dim visti As New List(Of String)
+        Dim copione As New Copione()
+        copione.Quando(Of frmConfig)(
+            Sub(f)
+                visti.AddRange({f.txtServiceEndPoint.Text, f.txtConsumerKey.Text, f.txtCodiceFiscale.Text, f.GridEnti.GetRow(0).Cells("codicecomune").Text})
+                f.txtCodiceFiscale.Text = "BNCLRA80A41F205Y"
+                f.GridEnti.AddItem("L682", "SUAP Comune di Varese", "SUAP_VA", "c_l682", "77", "suap@pec.varese.example.it")
+                Pulsante(f, "cmdOk").PerformClick()
+            End Sub)
+
+        Assert.True(copione.Esegui(Comando(plugin, "Configura"), 0))
+
+        Assert.Equal({Muta.BaseAddress, ConsumerKey, "RSSMRA70A01F205X", "Milano"}, visti)
+        Dim salvata As Configurazione = Configurazione.Load()
+        Assert.True(salvata.CaricaConfigurazione())
+        Assert.Equal("BNCLRA80A41F205Y", salvata.CodiceFiscale)
+        Assert.Equal({"F205", "L682"}, salvata.EntiDefiniti.Select(Function(e) e.CodiceComune))
+    End Sub
+
+    <Fact>
+    Public Sub ConfermaRifiutaDatiMancantiEAnnullaLasciaLeImpostazioni()
+        Dim plugin As PluginAUA = Prepara()
+        Dim prima As String = File.ReadAllText(Configurazione.FileConfigurazione)
+        Dim copione As New Copione()
+        copione.Quando(Of frmConfig)(
+            Sub(f)
+                f.txtServiceEndPoint.Text = " "
+                Pulsante(f, "cmdOk").PerformClick()
+            End Sub).
+            Quando(Of frmConfig)(
+            Sub(f)
+                f.txtServiceEndPoint.Text = "http://127.0.0.1:1"
+                f.GridEnti.AddItem("L682", "SUAP Comune di Varese", "", "c_l682")
+                Pulsante(f, "cmdOk").PerformClick()
+            End Sub, Function(f) copione.Messaggi.Count = 1).
+            Quando(Of frmConfig)(Sub(f) Pulsante(f, "cmdAnnulla").PerformClick(), Function(f) copione.Messaggi.Count = 2)
+
+        Assert.False(copione.Esegui(Comando(plugin, "Configura"), 0))
+
+        Assert.Equal({"Specificare l'URL del Servizio MUTA.", "I dati dell'ente del comune 'Varese' non sono definiti in modo corretto."}, copione.Messaggi)
+        Assert.Equal(prima, File.ReadAllText(Configurazione.FileConfigurazione))
+    End Sub
+
+    <Fact>
+    Public Sub VerificaParametriOttieneIlTokenOMostraLErroreDelServizio()
+        Dim plugin As PluginAUA = Prepara()
+        Dim copione As New Copione()
+        copione.Quando(Of frmConfig)(Sub(f) Pulsante(f, "cmdServiceEndPoint").PerformClick()).
+            Quando(Of frmConfig)(
+            Sub(f)
+                f.txtConsumerSecret.Text = "sbagliato"
+                Pulsante(f, "cmdServiceEndPoint").PerformClick()
+            End Sub, Function(f) copione.Messaggi.Count = 1).
+            Quando(Of frmConfig)(Sub(f) Pulsante(f, "cmdAnnulla").PerformClick(), Function(f) copione.Messaggi.Count = 2)
+
+        Assert.False(copione.Esegui(Comando(plugin, "Configura"), 0))
+
+        Assert.Equal({"Verifica completata con successo.", "Autenticazione non riuscita: codice utente o password non validi"}, copione.Messaggi)
+    End Sub
+
+    <Fact>
+    Public Sub AiutoApreIlManualeInRete()
+        Dim plugin As PluginAUA = Prepara()
+        Dim apri As String = Path.Combine(Cartella, "bin")
+        Dim aperto As String = Path.Combine(Cartella, "aperto.txt")
+        Directory.CreateDirectory(apri)
+        File.WriteAllText(Path.Combine(apri, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & aperto & "'" & vbLf)
+        Process.Start(New ProcessStartInfo("chmod", "+x xdg-open") With {.UseShellExecute = False, .WorkingDirectory = apri}).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", apri & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Dim copione As New Copione()
+        copione.Quando(Of frmConfig)(
+            Sub(f)
+                f.cmdHelp.PerformClick()
+                Pulsante(f, "cmdAnnulla").PerformClick()
+            End Sub)
+
+        copione.Esegui(Comando(plugin, "Configura"), 0)
+
+        Dim attesa As Date = Date.Now.AddSeconds(10)
+        While Not File.Exists(aperto) AndAlso Date.Now < attesa
+            Threading.Thread.Sleep(100)
+        End While
+        Assert.Equal("http://www.manuali-online.example/solo1/integrazione-aua", File.ReadAllText(aperto).Trim())
+    End Sub
+
 End Class
