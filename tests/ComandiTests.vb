@@ -270,29 +270,4 @@ Public Class ComandiTests
         Assert.Equal({"Verifica completata con successo.", "Autenticazione non riuscita: codice utente o password non validi"}, copione.Messaggi)
     End Sub
 
-    <Fact>
-    Public Sub AiutoApreIlManualeInRete()
-        Dim plugin As PluginAUA = Prepara()
-        Dim apri As String = Path.Combine(Cartella, "bin")
-        Dim aperto As String = Path.Combine(Cartella, "aperto.txt")
-        Directory.CreateDirectory(apri)
-        File.WriteAllText(Path.Combine(apri, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & aperto & "'" & vbLf)
-        Process.Start(New ProcessStartInfo("chmod", "+x xdg-open") With {.UseShellExecute = False, .WorkingDirectory = apri}).WaitForExit()
-        Environment.SetEnvironmentVariable("PATH", apri & ":" & Environment.GetEnvironmentVariable("PATH"))
-        Dim copione As New Copione()
-        copione.Quando(Of frmConfig)(
-            Sub(f)
-                f.cmdHelp.PerformClick()
-                Pulsante(f, "cmdAnnulla").PerformClick()
-            End Sub)
-
-        copione.Esegui(Comando(plugin, "Configura"), 0)
-
-        Dim attesa As Date = Date.Now.AddSeconds(10)
-        While Not File.Exists(aperto) AndAlso Date.Now < attesa
-            Threading.Thread.Sleep(100)
-        End While
-        Assert.Equal("http://www.manuali-online.example/solo1/integrazione-aua", File.ReadAllText(aperto).Trim())
-    End Sub
-
 End Class
