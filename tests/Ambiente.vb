@@ -141,6 +141,16 @@ Friend Class Copione
         Return Me
     End Function
 
+    ''' <summary>Clicks Invia on the detail dialog once its data check has let it.</summary>
+    Public Function Invia() As Copione
+        Return Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdOK.PerformClick(), Function(f) f.cmdOK.Enabled)
+    End Function
+
+    ''' <summary>Closes the detail dialog once an accepted message has turned Annulla into Chiudi.</summary>
+    Public Function Chiudi() As Copione
+        Return Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+    End Function
+
     ''' <summary>Runs corpo on a new UI thread and returns its result once every dialog it opened is closed.</summary>
     Public Function Esegui(corpo As Func(Of Boolean)) As Boolean
         Dim risultato As Boolean

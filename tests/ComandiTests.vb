@@ -33,7 +33,7 @@ Public Class ComandiTests
                 f.GridAllegatiRegistrazione.AddItem(New Object() {Path.Combine(AreaIstanza1, "Allegati", "Relazione tecnica.pdf"), "Relazione tecnica.pdf", "Relazione"})
                 f.cmdOK.PerformClick()
             End Sub, Function(f) f.cmdOK.Enabled).
-            Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+            Chiudi()
 
         Assert.True(copione.Esegui(Comando(plugin, "Registrazione..."), 1))
 
@@ -56,8 +56,8 @@ Public Class ComandiTests
     ''' <summary>Registers practice 1 through the Registrazione command and returns its practice code.</summary>
     Private Function Registra(plugin As PluginAUA) As String
         Dim copione As New Copione()
-        copione.Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdOK.PerformClick(), Function(f) f.cmdOK.Enabled).
-            Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+        copione.Invia().
+            Chiudi()
         Assert.True(copione.Esegui(Comando(plugin, "Registrazione..."), 1))
         Return Parametri(1)("codice_pratica")
     End Function
@@ -79,7 +79,7 @@ Public Class ComandiTests
                 f.txtZIPFile.Tag = archivio
                 f.cmdOK.PerformClick()
             End Sub, Function(f) copione.Messaggi.Count = 1).
-            Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+            Chiudi()
 
         Assert.True(copione.Esegui(Comando(plugin, "Registrazione..."), 1))
 
@@ -149,7 +149,7 @@ Public Class ComandiTests
                         f.cmdOK.PerformClick()
                     End Sub, Function(f) copione.Messaggi.Count = 1)
             End If
-            copione.Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+            copione.Chiudi()
             Assert.True(copione.Esegui(Comando(plugin, "Integrazione/Parere..."), 1))
             If altro Then Assert.Equal("I seguenti dati sono mancanti o errati:" & vbNewLine & " - Nessun allegato definito", copione.Messaggi(0))
             Assert.Equal("Comunicazione effettuata con successo.", copione.Messaggi.Last())
@@ -165,7 +165,7 @@ Public Class ComandiTests
         Dim plugin As PluginAUA = Prepara()
         Registra(plugin)
         Dim copione As New Copione()
-        copione.Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdOK.PerformClick(), Function(f) f.cmdOK.Enabled).
+        copione.Invia().
             Quando(Of frmRichiestaDettaglio)(
             Sub(f)
                 f.GridAllegatiIntegrazione.AddItem(New Object() {Path.Combine(AreaIstanza1, "Allegati", "Relazione tecnica.pdf"), "Relazione tecnica.pdf", ""})
@@ -176,7 +176,7 @@ Public Class ComandiTests
                 f.GridAllegatiIntegrazione.AddItem(New Object() {Path.Combine(AreaIstanza1, "Allegati", "Provvedimento AUA.pdf.p7m"), "Provvedimento AUA.pdf.p7m", "Provvedimento"})
                 f.cmdOK.PerformClick()
             End Sub, Function(f) copione.Messaggi.Count = 2).
-            Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+            Chiudi()
 
         Assert.True(copione.Esegui(Comando(plugin, "Chiusura..."), 1))
 
@@ -191,7 +191,7 @@ Public Class ComandiTests
         Dim plugin As PluginAUA = Prepara()
         Dim riprovabile As Boolean = False
         Dim copione As New Copione()
-        copione.Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdOK.PerformClick(), Function(f) f.cmdOK.Enabled).
+        copione.Invia().
             Quando(Of frmRichiestaDettaglio)(
             Sub(f)
                 riprovabile = f.cmdOK.Visible AndAlso f.cmdAnnulla.Text = "Annulla"

@@ -76,7 +76,7 @@ Public Class RegoleTests
                 mostrato = f.txtNumeroProtocollo.Text
                 f.cmdOK.PerformClick()
             End Sub, Function(f) f.cmdOK.Enabled).
-            Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
+            Chiudi()
 
         Assert.True(copione.Esegui(Comando(plugin, "Registrazione..."), 1))
 
