@@ -130,7 +130,6 @@ Friend Class Copione
 
     Private ReadOnly mPassi As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
     Public ReadOnly Messaggi As New List(Of String)
-    Private ReadOnly mAttivati As New HashSet(Of Form)
     Private mUltimo As String = ""
 
     ''' <summary>When a form of type T is on top and pronto holds, runs azione on it once.</summary>
@@ -204,8 +203,6 @@ Friend Class Copione
         ElseIf TypeOf sopra Is frmServiceError Then
             Messaggi.Add(DirectCast(sopra, frmServiceError).labError2.Text)
             sopra.DialogResult = DialogResult.Cancel
-        ElseIf mAttivati.Add(sopra) Then
-            sopra.Activate()
         ElseIf mPassi.Count > 0 AndAlso mPassi(0).Key(sopra) Then
             Dim passo = mPassi(0)
             mPassi.RemoveAt(0)
