@@ -86,12 +86,6 @@ Namespace Janus.Windows.GridEX
             mItems.Clear()
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mItems.Count
-            End Get
-        End Property
-
         Friend Function TextOf(value As Object) As String
             For Each item In mItems
                 If Object.Equals(Convert.ToString(item.Key), Convert.ToString(value)) Then Return item.Value
@@ -118,15 +112,6 @@ Namespace Janus.Windows.GridEX
             Get
                 Return mColumn.Name
             End Get
-        End Property
-
-        Public Property Caption As String
-            Get
-                Return mColumn.HeaderText
-            End Get
-            Set(value As String)
-                mColumn.HeaderText = value
-            End Set
         End Property
 
         ''' <summary>With a value list, a cell shows the list's text for its stored value.</summary>
@@ -230,12 +215,6 @@ Namespace Janus.Windows.GridEX
         Public ReadOnly Property RowType As RowType
             Get
                 Return If(mRow.IsNewRow, RowType.NewRecord, RowType.Record)
-            End Get
-        End Property
-
-        Public ReadOnly Property Position As Integer
-            Get
-                Return mRow.Index
             End Get
         End Property
 
