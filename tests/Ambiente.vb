@@ -150,7 +150,7 @@ Friend Class Copione
         Return Quando(Of frmRichiestaDettaglio)(Sub(f) f.cmdAnnulla.PerformClick(), Function(f) f.cmdAnnulla.Text = "Chiudi")
     End Function
 
-    ''' <summary>Runs corpo on a new UI thread and returns its result once every dialog it opened is closed.</summary>
+    ''' <summary>Runs corpo on a new UI thread, in the host's Italian culture, and returns its result once every dialog it opened is closed.</summary>
     Public Function Esegui(corpo As Func(Of Boolean)) As Boolean
         Dim risultato As Boolean
         Dim errore As Exception = Nothing
@@ -169,6 +169,7 @@ Friend Class Copione
                 End Try
             End Sub)
         thread.SetApartmentState(ApartmentState.STA)
+        thread.CurrentCulture = New Globalization.CultureInfo("it-IT")
         thread.Start()
         If Not thread.Join(TimeSpan.FromSeconds(30)) Then
             Throw New TimeoutException("Dialogo ancora aperto: " & mUltimo & "; messaggi: " & String.Join(" | ", Messaggi))

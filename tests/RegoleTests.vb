@@ -84,7 +84,7 @@ Public Class RegoleTests
         Assert.Equal("3456789", mostrato)
         Dim richiesta As String = File.ReadAllText(Directory.GetFiles(Path.Combine(AreaIstanza1, "Invio MUTA", "Log"), "*_registrazione_request.xml").Single())
         Assert.Contains("numero-registrazione=""3456789""", richiesta)
-        Assert.Contains("data-registrazione=""2026-11-12""", richiesta)
+        Assert.Contains("data-registrazione=""2026-11-15""", richiesta)
     End Sub
 
     <Fact>

@@ -93,6 +93,8 @@ End Class
 Module Program
     <STAThread>
     Sub Main()
+        ' The host runs on an Italian desktop: the practices' dates are dd/MM/yyyy text.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
         Application.EnableVisualStyles()
         Dim plugin As New PluginAUA With {
             .Path = IO.Path.GetDirectoryName(GetType(PluginAUA).Assembly.Location),

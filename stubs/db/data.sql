@@ -30,7 +30,7 @@ INSERT INTO proc_parametro VALUES
     (4, 1, 'Interoperabilità', 'interoperabilita');
 
 INSERT INTO istanza VALUES
-    (1, 1, 'AUA-2026-001', 'Autorizzazione unica ambientale per scarichi ed emissioni in atmosfera', '1234', '12/11/2026', '12/11/2026', NULL, 'Aperta', NULL, 'F205'),
+    (1, 1, 'AUA-2026-001', 'Autorizzazione unica ambientale per scarichi ed emissioni in atmosfera', '1234', '15/11/2026', '15/11/2026', NULL, 'Aperta', NULL, 'F205'),
     (2, 1, 'AUA-2026-002', 'Rinnovo autorizzazione scarichi', '1240', '13/11/2026', '13/11/2026', NULL, 'Aperta', NULL, NULL),
     (3, 1, 'AUA-2026-003', NULL, NULL, NULL, '14/11/2026', NULL, 'Aperta', NULL, 'F205'),
     (4, 1, 'AUA-2026-004', 'Modifica sostanziale emissioni', '2026/1190', '02/11/2026', '02/11/2026', NULL, 'Aperta', NULL, 'F205'),
