@@ -217,7 +217,18 @@ Public Class ComandiTests
             Sub(f)
                 visti.AddRange({f.txtServiceEndPoint.Text, f.txtConsumerKey.Text, f.txtCodiceFiscale.Text, f.GridEnti.GetRow(0).Cells("codicecomune").Text})
                 f.txtCodiceFiscale.Text = "BNCLRA80A41F205Y"
-                f.GridEnti.AddItem("L682", "SUAP Comune di Varese", "SUAP_VA", "c_l682", "77", "suap@pec.varese.example.it")
+                ' A new office entered as the user does: the municipality picked by name in the new-row line, then the other cells.
+                Dim riga As Integer = f.GridEnti.NewRowIndex
+                For Each cella In {("codicecomune", "Varese"), ("denominazione", "SUAP Comune di Varese"), ("codiceaoo", "SUAP_VA"),
+                                   ("codiceamministrazione", "c_l682"), ("identificativosuap", "77"), ("emailpec", "suap@pec.varese.example.it")}
+                    f.GridEnti.CurrentCell = f.GridEnti.Rows(riga).Cells(cella.Item1)
+                    f.GridEnti.BeginEdit(True)
+                    If cella.Item1 = "codicecomune" Then
+                        DirectCast(f.GridEnti.EditingControl, ComboBox).SelectedItem = cella.Item2
+                    Else
+                        f.GridEnti.EditingControl.Text = cella.Item2
+                    End If
+                Next
                 Pulsante(f, "cmdOk").PerformClick()
             End Sub)
 

@@ -93,6 +93,12 @@ Namespace Janus.Windows.GridEX
             Return Nothing
         End Function
 
+        Friend ReadOnly Property Texts As Object()
+            Get
+                Return mItems.Select(Function(item) CObj(item.Value)).ToArray()
+            End Get
+        End Property
+
         Friend Function ValueOf(text As String) As Object
             For Each item In mItems
                 If String.Equals(item.Value, text, StringComparison.CurrentCultureIgnoreCase) Then Return item.Key
@@ -179,6 +185,46 @@ Namespace Janus.Windows.GridEX
                 Return mGrid.DisplayText(mCell.ColumnIndex, mCell.Value)
             End Get
         End Property
+    End Class
+
+    ''' <summary>
+    ''' A text cell of the grid. In a column with a value list it is edited with a drop-down list of the
+    ''' list's texts, and the text picked is stored as its value (the grid commits an edit through
+    ''' ParseFormattedValue; Mono raises no CellParsing then).
+    ''' </summary>
+    Friend Class GridEXTextCell
+        Inherits DataGridViewTextBoxCell
+
+        ''' <summary>The column's value list, or Nothing when it has none.</summary>
+        Private ReadOnly Property ValueList As GridEXValueListItemCollection
+            Get
+                Dim column As GridEXColumn = DirectCast(DataGridView, GridEX).RootTable.Columns(ColumnIndex)
+                Return If(column.HasValueList, column.ValueList, Nothing)
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property EditType As Type
+            Get
+                Return If(ValueList Is Nothing, MyBase.EditType, GetType(DataGridViewComboBoxEditingControl))
+            End Get
+        End Property
+
+        Public Overrides Sub InitializeEditingControl(rowIndex As Integer, initialFormattedValue As Object, cellStyle As DataGridViewCellStyle)
+            If ValueList Is Nothing Then
+                MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, cellStyle)
+                Return
+            End If
+            Dim combo As ComboBox = DirectCast(DataGridView.EditingControl, ComboBox)
+            combo.DropDownStyle = ComboBoxStyle.DropDownList
+            combo.Items.Clear()
+            combo.Items.AddRange(ValueList.Texts)
+            combo.SelectedIndex = combo.Items.IndexOf(initialFormattedValue)
+        End Sub
+
+        Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As TypeConverter, valueTypeConverter As TypeConverter) As Object
+            Dim stored As Object = If(ValueList Is Nothing, Nothing, ValueList.ValueOf(Convert.ToString(formattedValue)))
+            Return If(stored, MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter))
+        End Function
     End Class
 
     Public Class GridEXCellCollection
@@ -332,7 +378,7 @@ Namespace Janus.Windows.GridEX
             Dim doc As New XmlDocument()
             doc.LoadXml(layoutString)
             For Each node As XmlElement In doc.SelectNodes("//RootTable/Columns/Column")
-                Dim column As New DataGridViewTextBoxColumn()
+                Dim column As New DataGridViewTextBoxColumn() With {.CellTemplate = New GridEXTextCell()}
                 column.Name = node.GetAttribute("Key")
                 column.HeaderText = node.GetAttribute("Caption")
                 If node.HasAttribute("Width") Then column.Width = Integer.Parse(node.GetAttribute("Width"))
@@ -365,18 +411,6 @@ Namespace Janus.Windows.GridEX
                 e.FormattingApplied = True
             End If
             MyBase.OnCellFormatting(e)
-        End Sub
-
-        ''' <summary>Typing a value list's text stores its value.</summary>
-        Protected Overrides Sub OnCellParsing(e As DataGridViewCellParsingEventArgs)
-            If e.ColumnIndex >= 0 AndAlso e.ColumnIndex < RootTable.Columns.Count AndAlso RootTable.Columns(e.ColumnIndex).HasValueList Then
-                Dim stored As Object = RootTable.Columns(e.ColumnIndex).ValueList.ValueOf(Convert.ToString(e.Value))
-                If stored IsNot Nothing Then
-                    e.Value = stored
-                    e.ParsingApplied = True
-                End If
-            End If
-            MyBase.OnCellParsing(e)
         End Sub
 
         Public Shadows ReadOnly Property RowCount As Integer
