@@ -27,4 +27,13 @@ Public Class frmAttesa
         End Set
     End Property
 
+    ''' <summary>
+    ''' Closes the window and disposes it. Mono's Form.Close ignores a modeless form while another
+    ''' form is the active modal one, as the detail dialog is during a send; Dispose takes it away.
+    ''' </summary>
+    Public Shadows Sub Close()
+        MyBase.Close()
+        Dispose()
+    End Sub
+
 End Class

@@ -195,7 +195,7 @@ Friend Class Copione
     Private Sub Rispondi()
         ' A message box is not among the open forms: it is found as the active one.
         Dim sopra As Form = Form.ActiveForm
-        If sopra Is Nothing OrElse sopra.GetType().Name <> "MessageBoxForm" Then sopra = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso Not f.IsDisposed AndAlso Not TypeOf f Is frmAttesa)
+        If sopra Is Nothing OrElse sopra.GetType().Name <> "MessageBoxForm" Then sopra = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso Not f.IsDisposed)
         If sopra Is Nothing Then Return
         mUltimo = sopra.GetType().Name & " """ & sopra.Text & """"
         If sopra.GetType().Name = "MessageBoxForm" Then

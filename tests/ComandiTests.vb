@@ -38,6 +38,7 @@ Public Class ComandiTests
         Assert.True(copione.Esegui(Comando(plugin, "Registrazione..."), 1))
 
         Assert.Equal({"Comunicazione effettuata con successo."}, copione.Messaggi)
+        Assert.Empty(Application.OpenForms.OfType(Of frmAttesa)())
         Assert.Equal("15/11/2026", dettaglio.txtDataProtocollo.Text)
         Dim valori = Parametri(1)
         Assert.Matches("^01234567890-\d{8}-\d{4}$", valori("codice_pratica"))
