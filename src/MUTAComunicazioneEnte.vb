@@ -83,20 +83,20 @@ Class MUTAComunicazioneEnte
   '       GetResponseData
   '--------------------------------------------------------------------------------------------
   Friend Shared Function GetResponseData(ByVal ResponseFromServer As String) As ModDeclare.TipoRisposta
-    ' Reads the outcome from the reply. Only the first child is examined at each level, so a
-    ' Header element before Body, or any node ahead of the expected one, leaves every field at its
-    ' default. An empty or unparsable reply ends the same way when XML_GetDocument returns
-    ' Nothing.
+    ' Reads the outcome from the reply. Body is looked up by name, so a Header element may come
+    ' before it; below Body only the first child is examined at each level, so any node ahead of
+    ' the expected one leaves every field at its default. An empty or unparsable reply ends the
+    ' same way when XML_GetDocument returns Nothing.
     Dim EsitoResponse As New ModDeclare.TipoRisposta
 
     Dim doc As XmlDocument = XML_GetDocument(ResponseFromServer)
     If doc Is Nothing = False Then
       Dim envelope As XmlElement = doc.DocumentElement
       If XML_GetNodeName(envelope).ToLower() = "envelope" AndAlso envelope.ChildNodes.Count <> 0 Then
-        ' CType to XmlElement throws InvalidCastException if the first child is a text or comment
-        ' node.
-        Dim body As XmlElement = CType(envelope.ChildNodes(0), XmlElement)
-        If XML_GetNodeName(body).ToLower() = "body" AndAlso body.ChildNodes.Count <> 0 Then
+        Dim body As XmlElement = XML_GetNode(envelope, "body")
+        If body IsNot Nothing AndAlso body.ChildNodes.Count <> 0 Then
+          ' CType to XmlElement throws InvalidCastException if the first child is a text or
+          ' comment node.
           Dim rispostaComunicazioneEnte As XmlElement = CType(body.ChildNodes(0), XmlElement)
           If XML_GetNodeName(rispostaComunicazioneEnte).ToLower() = "rispostacomunicazioneente" AndAlso rispostaComunicazioneEnte.ChildNodes.Count <> 0 Then
             Dim risposta As XmlElement = CType(rispostaComunicazioneEnte.ChildNodes(0), XmlElement)
@@ -187,7 +187,7 @@ Class MUTAComunicazioneEnte
     '------------------------------------------ 
     Dim _ContentId As String = "RichiestaComunicazioneEnte"
     ' The boundary is derived from the fixed content ID, so it is the same on every request. Its
-    ' text must not occur inside any part, including the raw zip bytes written below.
+    ' delimiter must not occur inside any part: the files go as base64 text, which has no "-".
     Dim _ContentBoudary As String = GetStringBase64(_ContentId)
     '------------------------------------------ 
     '   file name
@@ -276,7 +276,7 @@ Class MUTAComunicazioneEnte
       '------------------------------------------ 
       '   file data 
       '------------------------------------------ 
-      FileData = GetFileByteArray(mUploadZip.NomeFileOriginale)
+      FileData = Text.Encoding.ASCII.GetBytes(GetFileBase64(mUploadZip.NomeFileOriginale))
       _RequestStream.Write(FileData, 0, FileData.Length)
       '------------------------------------------ 
       '   aggiunge la fine del file allegato
@@ -417,10 +417,6 @@ Class MUTAComunicazioneEnte
       ' GetIntegrazioneXml reads mTipoCooperazione, mCodiceSospensione and mAllegati, so they must
       ' be set before this call.
       StrResponse += GetIntegrazioneXml(AddSuapEnte) & vbCrLf
-      '------------------------------------------ 
-      '   boundary della prossima parte
-      '------------------------------------------ 
-      StrResponse += "--" & _ContentBoudary & vbCrLf
 
       FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
       _RequestStream.Write(FileData, 0, FileData.Length)
@@ -447,7 +443,7 @@ Class MUTAComunicazioneEnte
           '------------------------------------------ 
           '   file data 
           '------------------------------------------ 
-          FileData = GetFileByteArray(mAllegati(I).NomeFileOriginale)
+          FileData = Text.Encoding.ASCII.GetBytes(GetFileBase64(mAllegati(I).NomeFileOriginale))
           ' The bytes come from NomeFileOriginale, while NomeFileAllegato is only the name used in
           ' the headers and the envelope.
           _RequestStream.Write(FileData, 0, FileData.Length)
@@ -586,10 +582,6 @@ Class MUTAComunicazioneEnte
       ' GetChiusuraXml walks mAllegati without a Nothing check, so Allegati must be assigned, even
       ' to an empty list, before a closure. The guard further down only covers the file parts.
       StrResponse += GetChiusuraXml(AddSuapEnte) & vbCrLf
-      '------------------------------------------ 
-      '   boundary della prossima parte
-      '------------------------------------------ 
-      StrResponse += "--" & _ContentBoudary & vbCrLf
 
       FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
       _RequestStream.Write(FileData, 0, FileData.Length)
@@ -612,7 +604,7 @@ Class MUTAComunicazioneEnte
           '------------------------------------------ 
           '   file data 
           '------------------------------------------ 
-          FileData = GetFileByteArray(mAllegati(I).NomeFileOriginale)
+          FileData = Text.Encoding.ASCII.GetBytes(GetFileBase64(mAllegati(I).NomeFileOriginale))
           _RequestStream.Write(FileData, 0, FileData.Length)
           '------------------------------------------ 
           '   aggiunge la fine del file allegato
@@ -941,8 +933,8 @@ Class MUTAComunicazioneEnte
   '       GetSuapEnteXml
   '--------------------------------------------------------------------------------------------
   Private Shared Function GetSuapEnteXml() As String
-    ' Builds the SUAP-ENTE attachment. Recipient and company names go through XML_EncodeText;
-    ' address, representative fields and sender data are inserted as they stand.
+    ' Builds the SUAP-ENTE attachment. Recipient and company names, address and representative's
+    ' name go through XML_EncodeText; codes and sender data are inserted as they stand.
     Dim data As String = ""
     data = data & "<se:cooperazione-suap-ente xmlns:se=""http://www.impresainungiorno.gov.it/schema/suap/ente"" xmlns:pi=""http://www.impresainungiorno.gov.it/schema/base"" xmlns:ps=""http://www.impresainungiorno.gov.it/schema/suap/pratica"" xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xsi:schemaLocation=""http://www.impresainungiorno.gov.it/schema/suap/ente"">"
     data = data & "   <info-schema data=""2012-05-24+02:00"" versione=""1.0.0""/>"
@@ -959,15 +951,15 @@ Class MUTAComunicazioneEnte
     data = data & "         <forma-giuridica codice=""XX"">NON PRECISATA</forma-giuridica>"
     data = data & "         <ragione-sociale>" + XML_EncodeText(gIstanza.Richiedente.RagioneSociale, False) + "</ragione-sociale>"
     data = data & "         <indirizzo>"
-    data = data & "            <stato codice=""" + gIstanza.Richiedente.Indirizzo.SiglaStato + """>" + gIstanza.Richiedente.Indirizzo.Stato + "</stato>"
-    data = data & "            <provincia sigla=""" + gIstanza.Richiedente.Indirizzo.SiglaProvincia + """>" + gIstanza.Richiedente.Indirizzo.Provincia + "</provincia>"
-    data = data & "            <comune codice-catastale=""" + gIstanza.Richiedente.Indirizzo.CodiceComune + """>" + gIstanza.Richiedente.Indirizzo.Comune + "</comune>"
-    data = data & "            <denominazione-stradale>" + gIstanza.Richiedente.Indirizzo.Indirizzo + "</denominazione-stradale>"
-    data = data & "            <numero-civico>" + gIstanza.Richiedente.Indirizzo.Civico + "</numero-civico>"
+    data = data & "            <stato codice=""" + gIstanza.Richiedente.Indirizzo.SiglaStato + """>" + XML_EncodeText(gIstanza.Richiedente.Indirizzo.Stato, False) + "</stato>"
+    data = data & "            <provincia sigla=""" + gIstanza.Richiedente.Indirizzo.SiglaProvincia + """>" + XML_EncodeText(gIstanza.Richiedente.Indirizzo.Provincia, False) + "</provincia>"
+    data = data & "            <comune codice-catastale=""" + gIstanza.Richiedente.Indirizzo.CodiceComune + """>" + XML_EncodeText(gIstanza.Richiedente.Indirizzo.Comune, False) + "</comune>"
+    data = data & "            <denominazione-stradale>" + XML_EncodeText(gIstanza.Richiedente.Indirizzo.Indirizzo, False) + "</denominazione-stradale>"
+    data = data & "            <numero-civico>" + XML_EncodeText(gIstanza.Richiedente.Indirizzo.Civico, False) + "</numero-civico>"
     data = data & "         </indirizzo>"
     data = data & "         <legale-rappresentante>"
-    data = data & "            <cognome>" + gIstanza.LegaleRappresentante.Cognome + "</cognome>"
-    data = data & "            <nome>" + gIstanza.LegaleRappresentante.Nome + "</nome>"
+    data = data & "            <cognome>" + XML_EncodeText(gIstanza.LegaleRappresentante.Cognome, False) + "</cognome>"
+    data = data & "            <nome>" + XML_EncodeText(gIstanza.LegaleRappresentante.Nome, False) + "</nome>"
     data = data & "            <codice-fiscale>" + gIstanza.LegaleRappresentante.CodiceFiscale + "</codice-fiscale>"
 
     ' Matched on the lowercased Rappresentanza. Each pair of synonyms shares one code, and any

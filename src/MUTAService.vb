@@ -60,6 +60,9 @@ Public Class MUTAService
     Friend Shared Function GetToken(ServiceEndPoint As String, ConsumerKey As String, ConsumerSecret As String) As Boolean
 
         Dim RispostaString As String = ""
+        ' A reply without token or lifetime must not leave those of an earlier call standing.
+        AuthorizationToken = ""
+        AuthorizationExpiresIn = 0
 
         Try
 

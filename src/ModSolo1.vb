@@ -215,10 +215,9 @@ Module ModSolo1
                     gIstanza.EntiDestinatari.Add(Soggetto)
                 End If
 
+                ' Only reached when the connection opened: otherwise the result stays False.
+                CaricaDatiIstanza = True
             End If
-            ' This is also reached when OpenConnection returns False. In that case gIstanza holds
-            ' only its defaults and an empty recipient list.
-            CaricaDatiIstanza = True
         Catch ex As Exception
             ' Errors are shown to the user rather than raised, and the function returns False.
             MostraErrore(ex, New StackTrace(True), "", MsgBoxStyle.Exclamation, "")

@@ -106,7 +106,7 @@ Module ModUtils
             mContentTypes.Add("mp3", "audio/mpeg")
             mContentTypes.Add("wma", "audio/x-ms-wma")
             mContentTypes.Add("wav", "audio/x-wav")
-            mContentTypes.Add("wmv", "audio/x-ms-wmv")
+            mContentTypes.Add("wmv", "video/x-ms-wmv")
 
             mContentTypes.Add("swf", "application/x-shockwave-flash")
             mContentTypes.Add("avi", "video/avi")
@@ -178,9 +178,9 @@ Module ModUtils
 
         ' The extension and its dot are removed before shortening, so only the name part is
         ' limited to 30 characters and it may start with a digit. "Relazione tecnica finale.pdf"
-        ' becomes "Relazione_tecnica_finale.pdf".
-        sRet = GetSegnalibro(sNome.Substring(0, sNome.Length - sExt.Length - 1), 30, True)
-        sRet &= "."
+        ' becomes "Relazione_tecnica_finale.pdf"; a name with no extension gets no dot.
+        sRet = GetSegnalibro(sNome.Substring(0, sNome.Length - sExt.Length - IIf(sExt = "", 0, 1)), 30, True)
+        If sExt <> "" Then sRet &= "."
         sRet &= sExt
 
         Return sRet
@@ -318,7 +318,7 @@ Module ModUtils
         Dim nRet As Integer = -1
 
         'ciclo la l'array di byte fino a quando ho trovato la prima occorrenza
-        For i As Integer = 0 To oBuffer.Length - sTesto.Length - 1
+        For i As Integer = 0 To oBuffer.Length - nByte.Length
             'se trovao la prima occorrenza
             If oBuffer(i) = nByte(0) Then
                 Dim bTrovato As Boolean = True
@@ -358,7 +358,7 @@ Module ModUtils
         ' Returns Nothing when the file does not exist, so callers must check the result before
         ' use.
         If My.Computer.FileSystem.FileExists(FileName) Then
-            Using oFile As New System.IO.FileStream(FileName, IO.FileMode.Open)
+            Using oFile As New System.IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim oBinary As New System.IO.BinaryReader(oFile)
                 oBuffer = oBinary.ReadBytes(oFile.Length)
                 oFile.Close()
@@ -372,7 +372,7 @@ Module ModUtils
     Function GetFileBase64(ByVal FileName As String) As String
 
         ' There is no existence check here, so a missing file raises an exception to the caller.
-        Using oFile As New System.IO.FileStream(FileName, IO.FileMode.Open)
+        Using oFile As New System.IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
             Dim oBinary As New System.IO.BinaryReader(oFile)
             Dim oBuffer() As Byte = oBinary.ReadBytes(oFile.Length)
             oFile.Close()

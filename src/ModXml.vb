@@ -58,9 +58,10 @@ Module ModXml
 
         If Not oParentNode Is Nothing AndAlso NodeName <> "" Then
             For Each oNode As XmlNode In oParentNode.ChildNodes
-                ' Matching ignores both prefix and case, and the first matching child is returned.
-                ' The result is Nothing when the parent is Nothing or the name is empty.
-                If XML_GetNodeName(oNode).ToLower() = NodeName.ToLower() Then
+                ' Only elements are matched, ignoring both prefix and case, and the first matching
+                ' child is returned. The result is Nothing when the parent is Nothing or the name
+                ' is empty.
+                If TypeOf oNode Is XmlElement AndAlso XML_GetNodeName(oNode).ToLower() = NodeName.ToLower() Then
                     'qui l'ho trovato
                     oRet = oNode
                     Exit For

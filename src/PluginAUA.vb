@@ -66,11 +66,11 @@ Public Class PluginAUA
           End If
         End With
 
-        Dim frm As New frmConfig()
-
-        If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-          result = True
-        End If
+        Using frm As New frmConfig()
+          If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            result = True
+          End If
+        End Using
       Catch ex As Exception
         ' Any failure, including in the settings copy, is reported here and the method returns
         ' False.
@@ -147,11 +147,11 @@ Public Class PluginAUA
         ' The same detail form serves all three commands. The request type must be set before
         ' the form is created.
         gTipoRichiesta = TipoRichiesta.Registrazione
-        Dim frm As New frmRichiestaDettaglio()
-
-        If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-          result = True
-        End If
+        Using frm As New frmRichiestaDettaglio()
+          If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            result = True
+          End If
+        End Using
 
       Catch ex As Exception
         MostraErrore(ex, New StackTrace(True), "", MsgBoxStyle.Exclamation, "")
@@ -216,11 +216,11 @@ Public Class PluginAUA
         End If
 
         gTipoRichiesta = TipoRichiesta.Integrazione
-        Dim frm As New frmRichiestaDettaglio()
-
-        If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-          result = True
-        End If
+        Using frm As New frmRichiestaDettaglio()
+          If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            result = True
+          End If
+        End Using
 
       Catch ex As Exception
         MostraErrore(ex, New StackTrace(True), "", MsgBoxStyle.Exclamation, "")
@@ -285,11 +285,11 @@ Public Class PluginAUA
         End If
 
         gTipoRichiesta = TipoRichiesta.Chiusura
-        Dim frm As New frmRichiestaDettaglio()
-
-        If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-          result = True
-        End If
+        Using frm As New frmRichiestaDettaglio()
+          If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            result = True
+          End If
+        End Using
 
       Catch ex As Exception
         MostraErrore(ex, New StackTrace(True), "", MsgBoxStyle.Exclamation, "")

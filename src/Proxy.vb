@@ -70,7 +70,8 @@ Public Class Proxy
 		ElseIf mProxyMode = TipoProxy.Manuale Then
 			Dim oTmpProxy As New WebProxy()
 			Dim strConnessione As String = mProxyAddress & IIf(mProxyPort = "", "", ":" & mProxyPort)
-			Dim tmpUri As New Uri(strConnessione)
+			' An address without a scheme, a plain host name or IP address, is taken as http.
+			Dim tmpUri As New Uri(IIf(strConnessione.Contains("://"), "", "http://") & strConnessione)
 			oTmpProxy.Address = tmpUri
 			' Credentials are attached only when a username is given. A password without a
 			' username is ignored.
@@ -92,7 +93,8 @@ Public Class Proxy
 		ElseIf mProxyMode = TipoProxy.Manuale Then
 			Dim oTmpProxy As New WebProxy()
 			Dim strConnessione As String = mProxyAddress & IIf(mProxyPort = "", "", ":" & mProxyPort)
-			Dim tmpUri As New Uri(strConnessione)
+			' An address without a scheme, a plain host name or IP address, is taken as http.
+			Dim tmpUri As New Uri(IIf(strConnessione.Contains("://"), "", "http://") & strConnessione)
 			oTmpProxy.Address = tmpUri
 			If mProxyUsername <> "" Then
 				oTmpProxy.Credentials = New NetworkCredential(mProxyUsername, mProxyPassword)

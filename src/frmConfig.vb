@@ -196,13 +196,8 @@ Public Class frmConfig
       End If
 
 
-      gConfigurazione.ServiceEndPoint = txtServiceEndPoint.Text.Trim
-      gConfigurazione.ConsumerKey = txtConsumerKey.Text.Trim
-      gConfigurazione.ConsumerSecret = txtConsumerSecret.Text.Trim
-      gConfigurazione.CodiceFiscale = txtCodiceFiscale.Text.Trim
-      gConfigurazione.AllegaPraticaCompleta = IIf(cboPraticaCompleta.SelectedIndex = 0, True, False)
-
-      gConfigurazione.EntiDefiniti.Clear()
+      ' The enti are gathered apart and written into gConfigurazione only once every row passes.
+      Dim mEnti As New List(Of TipoEnte)
       For I As Integer = 0 To GridEnti.RowCount - 1
         Dim mRow As GridEXRow = GridEnti.GetRow(I)
         ' Only Record rows become enti, so any other row type in the grid is skipped.
@@ -217,7 +212,7 @@ Public Class frmConfig
           ' Comune, AOO, amministrazione and denominazione are required, while SUAP and PEC may be
           ' empty. The first incomplete row stops the save.
           If mEnte.CodiceComune <> "" AndAlso mEnte.CodiceAOO <> "" AndAlso mEnte.CodiceAmministrazione <> "" AndAlso mEnte.Denominazione <> "" Then
-            gConfigurazione.EntiDefiniti.Add(mEnte)
+            mEnti.Add(mEnte)
           Else
             MessageBox.Show("I dati dell'ente del comune '" & mRow.Cells("codicecomune").Text & "' non sono definiti in modo corretto.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             GridEnti.Focus()
@@ -225,6 +220,13 @@ Public Class frmConfig
           End If
         End If
       Next
+
+      gConfigurazione.ServiceEndPoint = txtServiceEndPoint.Text.Trim
+      gConfigurazione.ConsumerKey = txtConsumerKey.Text.Trim
+      gConfigurazione.ConsumerSecret = txtConsumerSecret.Text.Trim
+      gConfigurazione.CodiceFiscale = txtCodiceFiscale.Text.Trim
+      gConfigurazione.AllegaPraticaCompleta = IIf(cboPraticaCompleta.SelectedIndex = 0, True, False)
+      gConfigurazione.EntiDefiniti = mEnti
 
       ' If the save fails, the dialog stays open with the data entered.
       If Not gConfigurazione.SalvaConfigurazione() Then

@@ -241,7 +241,7 @@ Partial Public Class frmRichiestaDettaglio
                 ' A file inside the case folder is shown relative to it, compared without regard
                 ' to case. A file outside the folder is shown with its absolute path. In both
                 ' cases Tag keeps the absolute path.
-                If OpenFileDialog1.FileName.ToUpper.StartsWith(gIstanza.AreaIstanza.ToUpper) Then
+                If OpenFileDialog1.FileName.ToUpper.StartsWith(gIstanza.AreaIstanza.ToUpper & "\") Then
                     'carico con il percorso relativo
                     txtZIPFile.Text = OpenFileDialog1.FileName.Substring(gIstanza.AreaIstanza.Length + 1)
                     txtZIPFile.Tag = OpenFileDialog1.FileName
@@ -275,7 +275,7 @@ Partial Public Class frmRichiestaDettaglio
                 ' A manually chosen XML file is accepted only if it passes the content check. A
                 ' file that fails leaves the field unchanged.
                 If VerificaTracciatoXml(OpenFileDialog1.FileName, True) Then
-                    If OpenFileDialog1.FileName.ToUpper.StartsWith(gIstanza.AreaIstanza.ToUpper) Then
+                    If OpenFileDialog1.FileName.ToUpper.StartsWith(gIstanza.AreaIstanza.ToUpper & "\") Then
                         'carico con il percorso relativo
                         txtTracciatoXml.Text = OpenFileDialog1.FileName.Substring(gIstanza.AreaIstanza.Length + 1)
                         txtTracciatoXml.Tag = OpenFileDialog1.FileName
@@ -313,7 +313,7 @@ Partial Public Class frmRichiestaDettaglio
             End With
 
             If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-                If OpenFileDialog1.FileName.ToUpper.StartsWith(gIstanza.AreaIstanza.ToUpper) Then
+                If OpenFileDialog1.FileName.ToUpper.StartsWith(gIstanza.AreaIstanza.ToUpper & "\") Then
                     'carico con il percorso relativo
                     txtDistintaProcedimento.Text = OpenFileDialog1.FileName.Substring(gIstanza.AreaIstanza.Length + 1)
                     txtDistintaProcedimento.Tag = OpenFileDialog1.FileName
@@ -349,7 +349,7 @@ Partial Public Class frmRichiestaDettaglio
             End With
 
             If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-                If OpenFileDialog1.FileName.ToUpper.StartsWith(gIstanza.AreaIstanza.ToUpper) Then
+                If OpenFileDialog1.FileName.ToUpper.StartsWith(gIstanza.AreaIstanza.ToUpper & "\") Then
                     'carico con il percorso relativo
                     txtRiepilogoSUE.Text = OpenFileDialog1.FileName.Substring(gIstanza.AreaIstanza.Length + 1)
                     txtRiepilogoSUE.Tag = OpenFileDialog1.FileName

@@ -56,16 +56,16 @@ Partial Public Class frmRichiestaDettaglio
             xmlDoc &= ("      <ragione-sociale>" & XML_EncodeText(gIstanza.Richiedente.RagioneSociale, False) & "</ragione-sociale>")
 
             xmlDoc &= ("      <indirizzo>")
-            xmlDoc &= ("         <stato codice=""" & gIstanza.Richiedente.Indirizzo.SiglaStato & """>" & gIstanza.Richiedente.Indirizzo.Stato & "</stato>")
-            xmlDoc &= ("         <provincia sigla=""" & gIstanza.Richiedente.Indirizzo.SiglaProvincia & """>" & gIstanza.Richiedente.Indirizzo.Provincia & "</provincia>")
-            xmlDoc &= ("         <comune codice-catastale=""" & gIstanza.Richiedente.Indirizzo.CodiceComune & """>" & gIstanza.Richiedente.Indirizzo.Comune & "</comune>")
-            xmlDoc &= ("         <denominazione-stradale>" & gIstanza.Richiedente.Indirizzo.Indirizzo & "</denominazione-stradale>")
-            xmlDoc &= ("         <numero-civico>" & gIstanza.Richiedente.Indirizzo.Civico & "</numero-civico>")
+            xmlDoc &= ("         <stato codice=""" & gIstanza.Richiedente.Indirizzo.SiglaStato & """>" & XML_EncodeText(gIstanza.Richiedente.Indirizzo.Stato, False) & "</stato>")
+            xmlDoc &= ("         <provincia sigla=""" & gIstanza.Richiedente.Indirizzo.SiglaProvincia & """>" & XML_EncodeText(gIstanza.Richiedente.Indirizzo.Provincia, False) & "</provincia>")
+            xmlDoc &= ("         <comune codice-catastale=""" & gIstanza.Richiedente.Indirizzo.CodiceComune & """>" & XML_EncodeText(gIstanza.Richiedente.Indirizzo.Comune, False) & "</comune>")
+            xmlDoc &= ("         <denominazione-stradale>" & XML_EncodeText(gIstanza.Richiedente.Indirizzo.Indirizzo, False) & "</denominazione-stradale>")
+            xmlDoc &= ("         <numero-civico>" & XML_EncodeText(gIstanza.Richiedente.Indirizzo.Civico, False) & "</numero-civico>")
             xmlDoc &= ("      </indirizzo>")
 
             xmlDoc &= ("      <legale-rappresentante>")
-            xmlDoc &= ("         <cognome>" & gIstanza.LegaleRappresentante.Cognome & "</cognome>")
-            xmlDoc &= ("         <nome>" & gIstanza.LegaleRappresentante.Nome & "</nome>")
+            xmlDoc &= ("         <cognome>" & XML_EncodeText(gIstanza.LegaleRappresentante.Cognome, False) & "</cognome>")
+            xmlDoc &= ("         <nome>" & XML_EncodeText(gIstanza.LegaleRappresentante.Nome, False) & "</nome>")
             xmlDoc &= ("         <codice-fiscale>" & gIstanza.LegaleRappresentante.CodiceFiscale & "</codice-fiscale>")
             ' The comparison is on the lower-cased text, so case does not matter. Any unmatched
             ' value, including an empty one, is written as OPC.
@@ -93,8 +93,8 @@ Partial Public Class frmRichiestaDettaglio
         xmlDoc &= ("   <dichiarante qualifica=""TITOLARE"">")
         ' The declarant is always the legal representative with qualifica TITOLARE, in both the
         ' person and the company case.
-        xmlDoc &= ("	     <cognome>" & gIstanza.LegaleRappresentante.Cognome & "</cognome>")
-        xmlDoc &= ("	     <nome>" & gIstanza.LegaleRappresentante.Nome & "</nome>")
+        xmlDoc &= ("	     <cognome>" & XML_EncodeText(gIstanza.LegaleRappresentante.Cognome, False) & "</cognome>")
+        xmlDoc &= ("	     <nome>" & XML_EncodeText(gIstanza.LegaleRappresentante.Nome, False) & "</nome>")
         xmlDoc &= ("      <codice-fiscale>" & gIstanza.LegaleRappresentante.CodiceFiscale & "</codice-fiscale>")
         xmlDoc &= ("   </dichiarante>")
 
@@ -109,8 +109,8 @@ Partial Public Class frmRichiestaDettaglio
 
         'XML
         xmlDoc &= ("      <distinta-modello-attivita nome-file=""" & mDistintaProcedimento.NomeFileAllegato & """>")
-        xmlDoc &= ("         <descrizione>" & mDistintaProcedimento.Descrizione & "</descrizione>")
-        xmlDoc &= ("         <nome-file-originale>" & CoreFunctions.GetFileName(mDistintaProcedimento.NomeFileOriginale, False) & "</nome-file-originale>")
+        xmlDoc &= ("         <descrizione>" & XML_EncodeText(mDistintaProcedimento.Descrizione, False) & "</descrizione>")
+        xmlDoc &= ("         <nome-file-originale>" & XML_EncodeText(CoreFunctions.GetFileName(mDistintaProcedimento.NomeFileOriginale, False), False) & "</nome-file-originale>")
         xmlDoc &= ("         <mime>" & ModUtils.GetFileContentType(mDistintaProcedimento.NomeFileOriginale) & "</mime>")
 
         ' The data file is nested inside the distinta element, not listed as a separate
@@ -123,16 +123,16 @@ Partial Public Class frmRichiestaDettaglio
 
         'RIEPILOGO AUA
         xmlDoc &= ("      <documento-allegato nome-file=""" & mRiepilogoPraticaSuap.NomeFileAllegato & """>")
-        xmlDoc &= ("         <descrizione>" & mRiepilogoPraticaSuap.Descrizione & "</descrizione>")
-        xmlDoc &= ("         <nome-file-originale>" & CoreFunctions.GetFileName(mRiepilogoPraticaSuap.NomeFileOriginale, False) & "</nome-file-originale>")
+        xmlDoc &= ("         <descrizione>" & XML_EncodeText(mRiepilogoPraticaSuap.Descrizione, False) & "</descrizione>")
+        xmlDoc &= ("         <nome-file-originale>" & XML_EncodeText(CoreFunctions.GetFileName(mRiepilogoPraticaSuap.NomeFileOriginale, False), False) & "</nome-file-originale>")
         xmlDoc &= ("         <mime>" & ModUtils.GetFileContentType(mRiepilogoPraticaSuap.NomeFileOriginale) & "</mime>")
         xmlDoc &= ("      </documento-allegato>")
 
         'RIEPILOGO SUE
         If (mRiepilogoSUE.NomeFileOriginale <> "" AndAlso CoreFunctions.FileExists(mRiepilogoSUE.NomeFileOriginale)) Then
             xmlDoc &= ("      <documento-allegato nome-file=""" & mRiepilogoSUE.NomeFileAllegato & """>")
-            xmlDoc &= ("         <descrizione>" & mRiepilogoSUE.Descrizione & "</descrizione>")
-            xmlDoc &= ("         <nome-file-originale>" & CoreFunctions.GetFileName(mRiepilogoSUE.NomeFileOriginale, False) & "</nome-file-originale>")
+            xmlDoc &= ("         <descrizione>" & XML_EncodeText(mRiepilogoSUE.Descrizione, False) & "</descrizione>")
+            xmlDoc &= ("         <nome-file-originale>" & XML_EncodeText(CoreFunctions.GetFileName(mRiepilogoSUE.NomeFileOriginale, False), False) & "</nome-file-originale>")
             xmlDoc &= ("         <mime>" & ModUtils.GetFileContentType(mRiepilogoSUE.NomeFileOriginale) & "</mime>")
             xmlDoc &= ("      </documento-allegato>")
         End If
@@ -141,8 +141,8 @@ Partial Public Class frmRichiestaDettaglio
         If (Not mAllegati Is Nothing AndAlso mAllegati.Count > 0) Then
             For i As Integer = 0 To mAllegati.Count - 1
                 xmlDoc &= ("      <documento-allegato nome-file=""" & mAllegati.Item(i).NomeFileAllegato & """>")
-                xmlDoc &= ("         <descrizione>" & mAllegati.Item(i).Descrizione & "</descrizione>")
-                xmlDoc &= ("         <nome-file-originale>" & CoreFunctions.GetFileName(mAllegati.Item(i).NomeFileOriginale, False) & "</nome-file-originale>")
+                xmlDoc &= ("         <descrizione>" & XML_EncodeText(mAllegati.Item(i).Descrizione, False) & "</descrizione>")
+                xmlDoc &= ("         <nome-file-originale>" & XML_EncodeText(CoreFunctions.GetFileName(mAllegati.Item(i).NomeFileOriginale, False), False) & "</nome-file-originale>")
                 xmlDoc &= ("         <mime>" & ModUtils.GetFileContentType(mAllegati.Item(i).NomeFileOriginale) & "</mime>")
                 xmlDoc &= ("      </documento-allegato>")
             Next i

@@ -21,7 +21,7 @@ Public Class frmServiceError
         If W > 800 Then W = 800
 
         H = My.Computer.Screen.WorkingArea.Height * 0.8
-        If H > 600 Then H = 400
+        If H > 600 Then H = 600
 
         If Message.ToLower.Contains("<html>") Then
             Me.WebBrowser1.DocumentText = Message

@@ -67,7 +67,7 @@ Friend Module Ambiente
         Directory.CreateDirectory(Path.Combine(Cartella, "applicazione"))
 
         Dim host As New AppHost With {.TipoDatabase = "PostgreSQL", .ConnectionString = ConnectionString,
-            .ApplicationFolder = Path.Combine(Cartella, "applicazione"), .DocumentsFolder = Path.Combine(Cartella, "documenti"), .User = "test"}
+            .ApplicationFolder = Path.Combine(Cartella, "applicazione"), .DocumentsFolder = Path.Combine(Cartella, "documenti"), .User = "test", .Proxy = New ProxySettings()}
         Configurazione.ApplicationFolder = host.ApplicationFolder
         With gConfigurazione
             .CaricaConfigurazione()

@@ -26,14 +26,19 @@ Public Class ComandiTests
     Public Sub RegistrazioneCostruisceLArchivioLoInviaESalvaICodici()
         Dim plugin As PluginAUA = Prepara()
         Dim dettaglio As frmRichiestaDettaglio = Nothing
+        Dim inviato As Boolean() = Nothing
         Dim copione As New Copione()
         copione.Quando(Of frmRichiestaDettaglio)(
             Sub(f)
                 dettaglio = f
-                f.GridAllegatiRegistrazione.AddItem(New Object() {Path.Combine(AreaIstanza1, "Allegati", "Relazione tecnica.pdf"), "Relazione tecnica.pdf", "Relazione"})
+                f.GridAllegatiRegistrazione.AddItem(New Object() {Path.Combine(AreaIstanza1, "Allegati", "Relazione tecnica.pdf"), "Relazione tecnica.pdf", "Relazione & calcoli"})
                 f.cmdOK.PerformClick()
             End Sub, Function(f) f.cmdOK.Enabled).
-            Chiudi()
+            Quando(Of frmRichiestaDettaglio)(
+            Sub(f)
+                inviato = {f.cmdOK.Visible, f.GridAllegatiRegistrazione.Enabled}
+                f.cmdAnnulla.PerformClick()
+            End Sub, Function(f) f.cmdAnnulla.Text = "Chiudi")
 
         Assert.True(copione.Esegui(Comando(plugin, "Registrazione..."), 1))
 
@@ -44,13 +49,15 @@ Public Class ComandiTests
         Assert.Matches("^01234567890-\d{8}-\d{4}$", valori("codice_pratica"))
         Assert.Equal("MUTA-0000001", valori("codice_muta"))
         Assert.EndsWith("|Registrazione|COMUNICAZIONE_RICEVUTA|Pratica registrata", valori("interoperabilita"))
-        Assert.False(dettaglio.cmdOK.Visible)
-        Assert.False(dettaglio.GridAllegatiRegistrazione.Enabled)
+        Assert.Equal({False, False}, inviato)
 
         Dim codice As String = valori("codice_pratica")
         Using zip As New ZipFile(Path.Combine(AreaIstanza1, "Invio MUTA", codice & ".ZIP"))
             Assert.Equal({codice & ".001.MDA.XML", codice & ".001.MDA.PDF.P7M", codice & ".002.PDF", codice & ".SUAP.XML", codice & ".PDF.P7M"},
                          zip.Cast(Of ZipEntry)().Select(Function(z) z.Name))
+            Dim riepilogo As New Xml.XmlDocument()
+            riepilogo.Load(zip.GetInputStream(zip.GetEntry(codice & ".SUAP.XML")))
+            Assert.Contains("Relazione & calcoli", riepilogo.SelectNodes("//descrizione").Cast(Of Xml.XmlNode)().Select(Function(n) n.InnerText))
         End Using
         Assert.False(File.Exists(Path.Combine(AreaIstanza1, "Invio MUTA", codice & ".SUAP.XML")))
     End Sub
@@ -264,11 +271,14 @@ Public Class ComandiTests
 
         Assert.Equal({"Specificare l'URL del Servizio MUTA.", "I dati dell'ente del comune 'Varese' non sono definiti in modo corretto."}, copione.Messaggi)
         Assert.Equal(prima, File.ReadAllText(Configurazione.FileConfigurazione))
+        Assert.Equal({Muta.BaseAddress, "F205"}, {gConfigurazione.ServiceEndPoint, gConfigurazione.EntiDefiniti.Single().CodiceComune})
     End Sub
 
     <Fact>
     Public Sub VerificaParametriOttieneIlTokenOMostraLErroreDelServizio()
         Dim plugin As PluginAUA = Prepara()
+        ' Through the host's proxy, given as a plain address and port.
+        DirectCast(plugin.AppHost, Solo1Host.AppHost).Proxy = New ProxySettings With {.Mode = Proxy.TipoProxy.Manuale, .Address = "127.0.0.1", .Port = New Uri(Muta.BaseAddress).Port.ToString()}
         Dim copione As New Copione()
         copione.Quando(Of frmConfig)(Sub(f) Pulsante(f, "cmdServiceEndPoint").PerformClick()).
             Quando(Of frmConfig)(

@@ -18,9 +18,10 @@ Public Class RegoleTests
         Dim rifiutata = MUTAComunicazioneEnte.GetResponseData(String.Format(Busta, "", "<eccezione><tipo>PRATICA_CHIUSA</tipo><descrizione>Chiusa</descrizione><nota>N1</nota></eccezione>"))
         Assert.Equal({"PRATICA_CHIUSA", "Chiusa", "N1", Nothing}, {rifiutata.Esito, rifiutata.EsitoDescrizione, rifiutata.EsitoNota, rifiutata.IdPratica})
 
-        ' Only the first child is read at each level: a Header before the Body leaves the reply empty.
+        ' The Body is found by name, after a Header too; the envelope cut from a multipart reply may end the buffer.
         Dim conHeader = MUTAComunicazioneEnte.GetResponseData(String.Format(Busta, "<soap:Header/>", "<eccezione><tipo>X</tipo></eccezione>"))
-        Assert.Null(conHeader.Esito)
+        Assert.Equal("X", conHeader.Esito)
+        Assert.Equal(2, GetIndexOf(Text.Encoding.ASCII.GetBytes("--</soap:Envelope>"), "</soap:Envelope>"))
     End Sub
 
     <Fact>
@@ -58,6 +59,11 @@ Public Class RegoleTests
                            Return True
                        End Function)
         Assert.Equal({"1190", "1240"}, protocolli)
+
+        ' A database that can't be reached is shown and the practice is not taken as loaded.
+        Configurazione.ConnectionString = "Host=127.0.0.1;Port=1;Username=postgres;Database=solo1"
+        Assert.False(copione.Esegui(Function() ModSolo1.CaricaDatiIstanza(1)))
+        Assert.Single(copione.Messaggi)
     End Sub
 
     <Fact>
@@ -92,6 +98,7 @@ Public Class RegoleTests
         Assert.Equal("Relazione_tecnica_finale.pdf", GetNomeAllegato("/doc/Relazione tecnica finale.pdf"))
         Assert.Equal("Parere_ARPA_n12.pdf.p7m", GetNomeAllegato("/doc/Parere ARPA n.12.pdf.p7m"))
         Assert.Equal("2026_verbale_di_conferenza_dei.pdf", GetNomeAllegato("/doc/2026 verbale di conferenza dei servizi.pdf"))
+        Assert.Equal("Planimetria", GetNomeAllegato("/doc/Planimetria"))
         Assert.Equal("pdf.p7m", GetFileExtension("Istanza.pdf.p7m"))
         Assert.Equal("p7m", GetFileExtension("Documento.Mda.p7m"))
         Assert.Equal("p7m", GetFileExtension("C:\cartella.x\documento.p7m"))
@@ -113,8 +120,13 @@ Public Class RegoleTests
         letta.SetEnteMittente("B157")
         Assert.True(String.IsNullOrEmpty(letta.EnteMittente.Denominazione))
 
-        File.WriteAllText(Configurazione.FileConfigurazione, "<Configurazione>")
+        ' A comment written by hand among the settings is passed over.
+        File.WriteAllText(Configurazione.FileConfigurazione, File.ReadAllText(Configurazione.FileConfigurazione).Replace("<Configurazione>", "<Configurazione><!-- URL del servizio -->"))
         Dim copione As New Copione()
+        Assert.True(copione.Esegui(Function() letta.CaricaConfigurazione()))
+        Assert.Equal(Muta.BaseAddress, letta.ServiceEndPoint)
+
+        File.WriteAllText(Configurazione.FileConfigurazione, "<Configurazione>")
         Assert.False(copione.Esegui(Function() letta.CaricaConfigurazione()))
         Assert.Single(copione.Messaggi)
     End Sub

@@ -181,7 +181,7 @@ Public Class MutaServer
         Return ""
     End Function
 
-    ''' <summary>The parts between the "--boundary" delimiters; a part with no header block is skipped.</summary>
+    ''' <summary>The parts between the "--boundary" delimiters, a base64 part decoded; a part with no header block is refused.</summary>
     Private Shared Function LeggiParti(corpo As Byte(), boundary As String) As List(Of Parte)
         Dim parti As New List(Of Parte)
         Dim delimitatore As Byte() = Encoding.ASCII.GetBytes("--" & boundary)
@@ -197,13 +197,22 @@ Public Class MutaServer
             If inizio + 1 < corpo.Length AndAlso corpo(inizio) = 13 AndAlso corpo(inizio + 1) = 10 Then inizio += 2
             If fine - 2 >= inizio AndAlso corpo(fine - 2) = 13 AndAlso corpo(fine - 1) = 10 Then fine -= 2
             Dim separatore As Integer = Cerca(corpo, {13, 10, 13, 10}, inizio)
-            If separatore < 0 OrElse separatore > fine Then Continue For
+            If separatore < 0 OrElse separatore > fine Then Throw New Rifiuto("RICHIESTA_NON_VALIDA", "Parte della richiesta senza intestazioni", "parte " & (k + 1), 400)
             Dim parte As New Parte()
+            Dim base64 As Boolean = False
             For Each riga As String In Encoding.UTF8.GetString(corpo, inizio, separatore - inizio).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
                 If riga.StartsWith("Content-ID:", StringComparison.OrdinalIgnoreCase) Then parte.ContentId = riga.Substring(11).Trim().Trim("<"c, ">"c)
+                If riga.StartsWith("Content-Transfer-Encoding:", StringComparison.OrdinalIgnoreCase) Then base64 = riga.Substring(26).Trim().Equals("base64", StringComparison.OrdinalIgnoreCase)
             Next
             parte.Corpo = New Byte(Math.Max(0, fine - separatore - 4) - 1) {}
             Array.Copy(corpo, separatore + 4, parte.Corpo, 0, parte.Corpo.Length)
+            If base64 Then
+                Try
+                    parte.Corpo = Convert.FromBase64String(Encoding.ASCII.GetString(parte.Corpo))
+                Catch ex As FormatException
+                    Throw New Rifiuto("ALLEGATO_NON_VALIDO", "Parte dichiarata base64 ma non codificata in base64", parte.ContentId, 400)
+                End Try
+            End If
             parti.Add(parte)
         Next
         Return parti
