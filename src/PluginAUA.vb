@@ -315,28 +315,28 @@ Public Class PluginAUA
   ''' </summary>
   Public ReadOnly Property Menus() As List(Of PluginMenu) Implements ISolo1Plugin.Menus
     Get
-      Dim IstanzaConfigura As New PluginCommand() With {
+      Dim cmdConfigura As New PluginCommand() With {
         .Text = "Configura",
         .Tooltip = "Configura",
         .Icon = My.Resources.ico_config.ToBitmap()
       }
       ' Setting Plugin is required, because Execute dereferences Plugin.AppHost.
-      IstanzaConfigura.Action = New ConfiguraAction() With {.Plugin = Me}
+      cmdConfigura.Action = New ConfiguraAction() With {.Plugin = Me}
 
       ' This root has the same text as the practice root. Only its Target puts it in the tools
       ' menu.
-      Dim rootIstanze As New PluginCommand() With {
+      Dim rootConfigura As New PluginCommand() With {
         .InsertSeparator = True,
         .Text = "Integrazione AUA",
         .Tooltip = "",
         .Icon = My.Resources.ico_IntegrazioneAUA.ToBitmap()
       }
 
-      rootIstanze.ChildCommands = New List(Of PluginCommand)
-      rootIstanze.ChildCommands.Add(IstanzaConfigura)
+      rootConfigura.ChildCommands = New List(Of PluginCommand)
+      rootConfigura.ChildCommands.Add(cmdConfigura)
 
       Dim menuConfigura As New PluginMenu() With {
-        .Command = rootIstanze,
+        .Command = rootConfigura,
         .Target = enumTarget.MainMenuTools,
         .ShowInMenu = True,
         .ShowInToolbar = True
