@@ -20,7 +20,7 @@ Partial Public Class frmRichiestaDettaglio
     ''' The check runs here rather than in Load because Load happens before the form is first shown
     ''' and activated.
     ''' </summary>
-    Private Sub frmEsegui_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmRichiestaDettaglio_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         On Error Resume Next
 
         If mLoadInCorso Then
