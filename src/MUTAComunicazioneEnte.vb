@@ -188,7 +188,7 @@ Class MUTAComunicazioneEnte
     Dim _ContentId As String = "RichiestaComunicazioneEnte"
     ' The boundary is derived from the fixed content ID, so it is the same on every request. Its
     ' delimiter must not occur inside any part: the files go as base64 text, which has no "-".
-    Dim _ContentBoudary As String = GetStringBase64(_ContentId)
+    Dim _ContentBoundary As String = GetStringBase64(_ContentId)
     '------------------------------------------ 
     '   file name
     '------------------------------------------ 
@@ -213,7 +213,7 @@ Class MUTAComunicazioneEnte
     request.Headers.Add("Interop-param", GetStringBase64("{""codiceFiscale"":""" & gConfigurazione.CodiceFiscale & """}"))
     ' The start parameter must equal the Content-ID of the first part, written below from the same
     ' _ContentId, which marks the SOAP envelope as the root of the multipart/related body.
-    request.ContentType = "multipart/related; type=""text/xml""; start=""<" & _ContentId & ">""; boundary=""" & _ContentBoudary & """"
+    request.ContentType = "multipart/related; type=""text/xml""; start=""<" & _ContentId & ">""; boundary=""" & _ContentBoundary & """"
     '------------------------------------------ 
     '   imposta il proxy
     '------------------------------------------ 
@@ -221,11 +221,10 @@ Class MUTAComunicazioneEnte
     ' The cast requires GetWebRequest to return an HttpWebRequest; any other WebRequest type
     ' throws InvalidCastException here.
     Proxy.SetProxy(_HttpRequest)
-    request = _HttpRequest
     '------------------------------------------ 
     '   aggiunge allegati alla request
     '------------------------------------------ 
-    Dim StrResponse As String = "", FileData As Byte() = Nothing
+    Dim StrRequest As String = "", FileData As Byte() = Nothing
     ' The body is streamed as it is built, so the envelope, the SUAP-ENTE XML and the file reads
     ' all happen with the connection open. An exception before the closing delimiter abandons the
     ' request.
@@ -233,43 +232,43 @@ Class MUTAComunicazioneEnte
       '------------------------------------------ 
       '   aggiunge xml richiesta
       '------------------------------------------ 
-      StrResponse = "--" & _ContentBoudary & vbCrLf
-      StrResponse += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
-      StrResponse += "Content-Transfer-Encoding: 8bit" & vbCrLf
-      StrResponse += "Content-ID: <" & _ContentId & ">" & vbCrLf & vbCrLf
-      StrResponse += GetRegistrazioneXml(AddSuapEnte) & vbCrLf
+      StrRequest = "--" & _ContentBoundary & vbCrLf
+      StrRequest += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
+      StrRequest += "Content-Transfer-Encoding: 8bit" & vbCrLf
+      StrRequest += "Content-ID: <" & _ContentId & ">" & vbCrLf & vbCrLf
+      StrRequest += GetRegistrazioneXml(AddSuapEnte) & vbCrLf
       ' Encoding.UTF8.GetBytes emits no byte-order mark, so none lands between the part headers
       ' and the text announced as UTF-8.
-      FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+      FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
       _RequestStream.Write(FileData, 0, FileData.Length)
       '------------------------------------------ 
       '   aggiunge xml suap-ente
       '------------------------------------------ 
       If AddSuapEnte Then
-        StrResponse = "--" & _ContentBoudary & vbCrLf
-        StrResponse += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
-        StrResponse += "Content-Transfer-Encoding: 8bit" & vbCrLf
+        StrRequest = "--" & _ContentBoundary & vbCrLf
+        StrRequest += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
+        StrRequest += "Content-Transfer-Encoding: 8bit" & vbCrLf
         ' Written only when AddSuapEnte is True, which GetResponse always passes for registration.
-        StrResponse += "Content-ID: <" & _NameXml & ">" & vbCrLf
-        StrResponse += "Content-Disposition: attachment; name=""" & _NameXml & """; filename=""" & _NameXml & """" & vbCrLf & vbCrLf
-        StrResponse += GetSuapEnteXml() & vbCrLf
-        FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+        StrRequest += "Content-ID: <" & _NameXml & ">" & vbCrLf
+        StrRequest += "Content-Disposition: attachment; name=""" & _NameXml & """; filename=""" & _NameXml & """" & vbCrLf & vbCrLf
+        StrRequest += GetSuapEnteXml() & vbCrLf
+        FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
         _RequestStream.Write(FileData, 0, FileData.Length)
       End If
       '------------------------------------------ 
       '   aggiunge allegato
       '------------------------------------------ 
-      StrResponse = "--" & _ContentBoudary & vbCrLf
-      StrResponse += "Content-Type: application/octet-stream" & vbCrLf
-      StrResponse += "Content-Transfer-Encoding: base64" & vbCrLf
+      StrRequest = "--" & _ContentBoundary & vbCrLf
+      StrRequest += "Content-Type: application/octet-stream" & vbCrLf
+      StrRequest += "Content-Transfer-Encoding: base64" & vbCrLf
       ' The Content-ID and filename must equal the cid: reference and nome-file that
       ' GetRegistrazioneXml builds from the same practice code and suffix.
-      StrResponse += "Content-ID: <" & _NameZip & ">" & vbCrLf
-      StrResponse += "Content-Disposition: attachment; name=""" & _NameZip & """; filename=""" & _NameZip & """" & vbCrLf & vbCrLf
+      StrRequest += "Content-ID: <" & _NameZip & ">" & vbCrLf
+      StrRequest += "Content-Disposition: attachment; name=""" & _NameZip & """; filename=""" & _NameZip & """" & vbCrLf & vbCrLf
       '------------------------------------------ 
       '   scrive file allegato
       '------------------------------------------ 
-      FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+      FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
       ' mUploadZip must be assigned before this call; if it is Nothing, the read that follows
       ' throws after these headers have already been sent.
       _RequestStream.Write(FileData, 0, FileData.Length)
@@ -281,24 +280,23 @@ Class MUTAComunicazioneEnte
       '------------------------------------------ 
       '   aggiunge la fine del file allegato
       '------------------------------------------ 
-      StrResponse = vbCrLf
+      StrRequest = vbCrLf
       ' Each part body must end with CRLF because the next delimiter is recognised only as CRLF,
       ' then "--" and the boundary.
-      FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+      FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
       _RequestStream.Write(FileData, 0, FileData.Length)
       '------------------------------------------ 
       '   'footer
       '------------------------------------------ 
-      StrResponse = "--" & _ContentBoudary & "--"
+      StrRequest = "--" & _ContentBoundary & "--"
       ' The closing delimiter carries the trailing "--"; nothing is written after it.
-      FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+      FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
       _RequestStream.Write(FileData, 0, FileData.Length)
       '------------------------------------------ 
       '   chiude lo stream
       '------------------------------------------
       _RequestStream.Close()
     End Using
-    Dim StrRequest As String = ""
     Try
       Dim Response As WebResponse = request.GetResponse()
       ' A multipart reply carries the envelope among MIME parts and is cut out of the raw bytes;
@@ -323,13 +321,13 @@ Class MUTAComunicazioneEnte
             ' ends right after the tag. Example: iStart 120, iEnd 900 and a 16-byte tag give 796
             ' bytes read from offset 120, the last at 915. The tag is ASCII, so its character
             ' count equals its byte count; the lowercase spelling only supplies that length.
-            StrRequest = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soap:envelope>".Length)
+            XmlResponse = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soap:envelope>".Length)
           End If
         ElseIf GetIndexOf(buffer, "<soapenv:Envelope") > 0 Then
           Dim iStart As Integer = GetIndexOf(buffer, "<soapenv:Envelope")
           Dim iEnd As Integer = GetIndexOf(buffer, "</soapenv:Envelope>")
           If iStart > 0 AndAlso iEnd > iStart Then
-            StrRequest = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soapenv:envelope>".Length)
+            XmlResponse = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soapenv:envelope>".Length)
           End If
         End If
       Else
@@ -337,7 +335,7 @@ Class MUTAComunicazioneEnte
           Using _StreamReader As New StreamReader(_ResponseStream)
             ' StreamReader decodes as UTF-8 unless a byte-order mark says otherwise; the charset
             ' in the Content-Type is not consulted.
-            StrRequest = _StreamReader.ReadToEnd()
+            XmlResponse = _StreamReader.ReadToEnd()
           End Using
         End Using
       End If
@@ -346,21 +344,19 @@ Class MUTAComunicazioneEnte
       If ex.Response IsNot Nothing Then
         Using ResponseStream As Stream = ex.Response.GetResponseStream()
           Using StreamReader As New StreamReader(ResponseStream)
-            StrRequest = StreamReader.ReadToEnd()
+            XmlResponse = StreamReader.ReadToEnd()
           End Using
         End Using
       End If
       ' An HTTP error status that carries a body, such as a SOAP fault, is returned as an ordinary
       ' reply so GetResponseData can read it. The exception propagates only when there is no
       ' response or its body is empty.
-      If StrRequest = "" Then Throw ex
+      If XmlResponse = "" Then Throw ex
     End Try
     '------------------------------------------ 
     '   salva la response per debug
     '------------------------------------------
-    MUTAService.DebugWriteFile(gIstanza.CodicePratica & "_registrazione_response.xml", StrRequest)
-    ' StrRequest holds the reply text, the same text written to the debug file above.
-    XmlResponse = StrRequest
+    MUTAService.DebugWriteFile(gIstanza.CodicePratica & "_registrazione_response.xml", XmlResponse)
     Return XmlResponse
   End Function
   '--------------------------------------------------------------------------------------------
@@ -379,7 +375,7 @@ Class MUTAComunicazioneEnte
     '   scrive header e footer della richiesta
     '------------------------------------------ 
     Dim _ContentId As String = "RichiestaComunicazioneEnte"
-    Dim _ContentBoudary As String = GetStringBase64(_ContentId)
+    Dim _ContentBoundary As String = GetStringBase64(_ContentId)
     '------------------------------------------ 
     '   file name
     '------------------------------------------ 
@@ -395,30 +391,29 @@ Class MUTAComunicazioneEnte
     request.Timeout = 1000000
     request.Headers.Add("Authorization", MUTAService.AuthorizationTokenType + " " + MUTAService.AuthorizationToken)
     request.Headers.Add("Interop-param", GetStringBase64("{""codiceFiscale"":""" & gConfigurazione.CodiceFiscale & """}"))
-    request.ContentType = "multipart/related; type=""text/xml""; start=""<" & _ContentId & ">""; boundary=""" & _ContentBoudary & """"
+    request.ContentType = "multipart/related; type=""text/xml""; start=""<" & _ContentId & ">""; boundary=""" & _ContentBoundary & """"
     '------------------------------------------ 
     '   imposta il proxy
     '------------------------------------------ 
     Dim _HttpRequest As HttpWebRequest = CType(request, HttpWebRequest)
     Proxy.SetProxy(_HttpRequest)
-    request = _HttpRequest
     '------------------------------------------ 
     '   aggiunge allegati alla request
     '------------------------------------------ 
-    Dim StrResponse As String = "", FileData As Byte() = Nothing
+    Dim StrRequest As String = "", FileData As Byte() = Nothing
     Using _RequestStream As Stream = request.GetRequestStream()
       '------------------------------------------ 
       '   aggiunge xml richiesta
       '------------------------------------------ 
-      StrResponse = "--" & _ContentBoudary & vbCrLf
-      StrResponse += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
-      StrResponse += "Content-Transfer-Encoding: 8bit" & vbCrLf
-      StrResponse += "Content-ID: <" & _ContentId & ">" & vbCrLf & vbCrLf
+      StrRequest = "--" & _ContentBoundary & vbCrLf
+      StrRequest += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
+      StrRequest += "Content-Transfer-Encoding: 8bit" & vbCrLf
+      StrRequest += "Content-ID: <" & _ContentId & ">" & vbCrLf & vbCrLf
       ' GetIntegrazioneXml reads mTipoCooperazione, mCodiceSospensione and mAllegati, so they must
       ' be set before this call.
-      StrResponse += GetIntegrazioneXml(AddSuapEnte) & vbCrLf
+      StrRequest += GetIntegrazioneXml(AddSuapEnte) & vbCrLf
 
-      FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+      FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
       _RequestStream.Write(FileData, 0, FileData.Length)
 
       '------------------------------------------ 
@@ -428,17 +423,17 @@ Class MUTAComunicazioneEnte
         ' A Nothing or empty list sends no file parts, and the envelope then lists none either,
         ' since GetIntegrazioneXml applies the same test.
         For I As Integer = 0 To mAllegati.Count - 1
-          StrResponse = "--" & _ContentBoudary & vbCrLf
-          StrResponse += "Content-Type: application/octet-stream" & vbCrLf
-          StrResponse += "Content-Transfer-Encoding: base64" & vbCrLf
+          StrRequest = "--" & _ContentBoundary & vbCrLf
+          StrRequest += "Content-Type: application/octet-stream" & vbCrLf
+          StrRequest += "Content-Transfer-Encoding: base64" & vbCrLf
           ' The Content-ID is the attachment name as it stands, matching the cid: reference in the
           ' envelope. Two attachments with the same NomeFileAllegato would share one Content-ID.
-          StrResponse += "Content-ID: <" & mAllegati(I).NomeFileAllegato & ">" & vbCrLf
-          StrResponse += "Content-Disposition: attachment; name=""" & mAllegati(I).NomeFileAllegato & """; filename=""" & mAllegati(I).NomeFileAllegato & """" & vbCrLf & vbCrLf
+          StrRequest += "Content-ID: <" & mAllegati(I).NomeFileAllegato & ">" & vbCrLf
+          StrRequest += "Content-Disposition: attachment; name=""" & mAllegati(I).NomeFileAllegato & """; filename=""" & mAllegati(I).NomeFileAllegato & """" & vbCrLf & vbCrLf
           '------------------------------------------ 
           '   scrive file allegato
           '------------------------------------------ 
-          FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+          FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
           _RequestStream.Write(FileData, 0, FileData.Length)
           '------------------------------------------ 
           '   file data 
@@ -450,8 +445,8 @@ Class MUTAComunicazioneEnte
           '------------------------------------------ 
           '   aggiunge la fine del file allegato
           '------------------------------------------ 
-          StrResponse = vbCrLf
-          FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+          StrRequest = vbCrLf
+          FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
           _RequestStream.Write(FileData, 0, FileData.Length)
         Next
       End If
@@ -459,28 +454,27 @@ Class MUTAComunicazioneEnte
       '   aggiunge xml suap-ente
       '------------------------------------------ 
       If AddSuapEnte Then
-        StrResponse = "--" & _ContentBoudary & vbCrLf
-        StrResponse += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
-        StrResponse += "Content-Transfer-Encoding: 8bit" & vbCrLf
+        StrRequest = "--" & _ContentBoundary & vbCrLf
+        StrRequest += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
+        StrRequest += "Content-Transfer-Encoding: 8bit" & vbCrLf
         ' Must match the cid: reference built from _NameXml in GetIntegrazioneXml.
-        StrResponse += "Content-ID: <" & _NameXml & ">" & vbCrLf
-        StrResponse += "Content-Disposition: attachment; name=""" & _NameXml & """; filename=""" & _NameXml & """" & vbCrLf & vbCrLf
-        StrResponse += GetSuapEnteXml() & vbCrLf
-        FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+        StrRequest += "Content-ID: <" & _NameXml & ">" & vbCrLf
+        StrRequest += "Content-Disposition: attachment; name=""" & _NameXml & """; filename=""" & _NameXml & """" & vbCrLf & vbCrLf
+        StrRequest += GetSuapEnteXml() & vbCrLf
+        FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
         _RequestStream.Write(FileData, 0, FileData.Length)
       End If
       '------------------------------------------ 
       '   scrive la fine della request
       '------------------------------------------ 
-      StrResponse = "--" & _ContentBoudary & "--"
-      FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+      StrRequest = "--" & _ContentBoundary & "--"
+      FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
       _RequestStream.Write(FileData, 0, FileData.Length)
       '------------------------------------------ 
       '   chiude lo stream
       '------------------------------------------
       _RequestStream.Close()
     End Using
-    Dim StrRequest As String = ""
     Try
       Dim Response As WebResponse = request.GetResponse()
       If Response.ContentType.ToLower().Contains("multipart") Then
@@ -495,19 +489,19 @@ Class MUTAComunicazioneEnte
           Dim iStart As Integer = GetIndexOf(buffer, "<soap:Envelope")
           Dim iEnd As Integer = GetIndexOf(buffer, "</soap:Envelope>")
           If iStart > 0 AndAlso iEnd > iStart Then
-            StrRequest = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soap:envelope>".Length)
+            XmlResponse = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soap:envelope>".Length)
           End If
         ElseIf GetIndexOf(buffer, "<soapenv:Envelope") > 0 Then
           Dim iStart As Integer = GetIndexOf(buffer, "<soapenv:Envelope")
           Dim iEnd As Integer = GetIndexOf(buffer, "</soapenv:Envelope>")
           If iStart > 0 AndAlso iEnd > iStart Then
-            StrRequest = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soapenv:envelope>".Length)
+            XmlResponse = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soapenv:envelope>".Length)
           End If
         End If
       Else
         Using _ResponseStream As Stream = Response.GetResponseStream()
           Using _StreamReader As New StreamReader(_ResponseStream)
-            StrRequest = _StreamReader.ReadToEnd()
+            XmlResponse = _StreamReader.ReadToEnd()
           End Using
         End Using
       End If
@@ -516,17 +510,16 @@ Class MUTAComunicazioneEnte
       If ex.Response IsNot Nothing Then
         Using ResponseStream As Stream = ex.Response.GetResponseStream()
           Using StreamReader As New StreamReader(ResponseStream)
-            StrRequest = StreamReader.ReadToEnd()
+            XmlResponse = StreamReader.ReadToEnd()
           End Using
         End Using
       End If
-      If StrRequest = "" Then Throw ex
+      If XmlResponse = "" Then Throw ex
     End Try
     '------------------------------------------ 
     '   salva la response per debug
     '------------------------------------------
-    MUTAService.DebugWriteFile(gIstanza.CodicePratica & "_integrazione_response.xml", StrRequest)
-    XmlResponse = StrRequest
+    MUTAService.DebugWriteFile(gIstanza.CodicePratica & "_integrazione_response.xml", XmlResponse)
     Return XmlResponse
   End Function
   '--------------------------------------------------------------------------------------------
@@ -544,7 +537,7 @@ Class MUTAComunicazioneEnte
     '   scrive header e footer della richiesta
     '------------------------------------------ 
     Dim _ContentId As String = "RichiestaComunicazioneEnte"
-    Dim _ContentBoudary As String = GetStringBase64(_ContentId)
+    Dim _ContentBoundary As String = GetStringBase64(_ContentId)
     '------------------------------------------ 
     '   file name
     '------------------------------------------ 
@@ -560,30 +553,29 @@ Class MUTAComunicazioneEnte
     request.Timeout = 1000000
     request.Headers.Add("Authorization", MUTAService.AuthorizationTokenType + " " + MUTAService.AuthorizationToken)
     request.Headers.Add("Interop-param", GetStringBase64("{""codiceFiscale"":""" & gConfigurazione.CodiceFiscale & """}"))
-    request.ContentType = "multipart/related; type=""text/xml""; start=""<" & _ContentId & ">""; boundary=""" & _ContentBoudary & """"
+    request.ContentType = "multipart/related; type=""text/xml""; start=""<" & _ContentId & ">""; boundary=""" & _ContentBoundary & """"
     '------------------------------------------ 
     '   imposta il proxy
     '------------------------------------------ 
     Dim _HttpRequest As HttpWebRequest = CType(request, HttpWebRequest)
     Proxy.SetProxy(_HttpRequest)
-    request = _HttpRequest
     '------------------------------------------ 
     '   aggiunge allegati alla request
     '------------------------------------------ 
-    Dim StrResponse As String = "", FileData As Byte() = Nothing
+    Dim StrRequest As String = "", FileData As Byte() = Nothing
     Using _RequestStream As Stream = request.GetRequestStream()
       '------------------------------------------ 
       '   aggiunge xml richiesta
       '------------------------------------------ 
-      StrResponse = "--" & _ContentBoudary & vbCrLf
-      StrResponse += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
-      StrResponse += "Content-Transfer-Encoding: 8bit" & vbCrLf
-      StrResponse += "Content-ID: <" & _ContentId & ">" & vbCrLf & vbCrLf
+      StrRequest = "--" & _ContentBoundary & vbCrLf
+      StrRequest += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
+      StrRequest += "Content-Transfer-Encoding: 8bit" & vbCrLf
+      StrRequest += "Content-ID: <" & _ContentId & ">" & vbCrLf & vbCrLf
       ' GetChiusuraXml walks mAllegati without a Nothing check, so Allegati must be assigned, even
       ' to an empty list, before a closure. The guard further down only covers the file parts.
-      StrResponse += GetChiusuraXml(AddSuapEnte) & vbCrLf
+      StrRequest += GetChiusuraXml(AddSuapEnte) & vbCrLf
 
-      FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+      FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
       _RequestStream.Write(FileData, 0, FileData.Length)
 
       '------------------------------------------ 
@@ -591,15 +583,15 @@ Class MUTAComunicazioneEnte
       '------------------------------------------ 
       If mAllegati IsNot Nothing AndAlso mAllegati.Count > 0 Then
         For I As Integer = 0 To mAllegati.Count - 1
-          StrResponse = "--" & _ContentBoudary & vbCrLf
-          StrResponse += "Content-Type: application/octet-stream" & vbCrLf
-          StrResponse += "Content-Transfer-Encoding: base64" & vbCrLf
-          StrResponse += "Content-ID: <" & mAllegati(I).NomeFileAllegato & ">" & vbCrLf
-          StrResponse += "Content-Disposition: attachment; name=""" & mAllegati(I).NomeFileAllegato & """; filename=""" & mAllegati(I).NomeFileAllegato & """" & vbCrLf & vbCrLf
+          StrRequest = "--" & _ContentBoundary & vbCrLf
+          StrRequest += "Content-Type: application/octet-stream" & vbCrLf
+          StrRequest += "Content-Transfer-Encoding: base64" & vbCrLf
+          StrRequest += "Content-ID: <" & mAllegati(I).NomeFileAllegato & ">" & vbCrLf
+          StrRequest += "Content-Disposition: attachment; name=""" & mAllegati(I).NomeFileAllegato & """; filename=""" & mAllegati(I).NomeFileAllegato & """" & vbCrLf & vbCrLf
           '------------------------------------------ 
           '   scrive file allegato
           '------------------------------------------ 
-          FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+          FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
           _RequestStream.Write(FileData, 0, FileData.Length)
           '------------------------------------------ 
           '   file data 
@@ -609,8 +601,8 @@ Class MUTAComunicazioneEnte
           '------------------------------------------ 
           '   aggiunge la fine del file allegato
           '------------------------------------------ 
-          StrResponse = vbCrLf
-          FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+          StrRequest = vbCrLf
+          FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
           _RequestStream.Write(FileData, 0, FileData.Length)
         Next
       End If
@@ -618,27 +610,26 @@ Class MUTAComunicazioneEnte
       '   aggiunge xml suap-ente
       '------------------------------------------ 
       If AddSuapEnte Then
-        StrResponse = "--" & _ContentBoudary & vbCrLf
-        StrResponse += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
-        StrResponse += "Content-Transfer-Encoding: 8bit" & vbCrLf
-        StrResponse += "Content-ID: <" & _NameXml & ">" & vbCrLf
-        StrResponse += "Content-Disposition: attachment; name=""" & _NameXml & """; filename=""" & _NameXml & """" & vbCrLf & vbCrLf
-        StrResponse += GetSuapEnteXml() & vbCrLf
-        FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+        StrRequest = "--" & _ContentBoundary & vbCrLf
+        StrRequest += "Content-Type: text/xml; charset=UTF-8" & vbCrLf
+        StrRequest += "Content-Transfer-Encoding: 8bit" & vbCrLf
+        StrRequest += "Content-ID: <" & _NameXml & ">" & vbCrLf
+        StrRequest += "Content-Disposition: attachment; name=""" & _NameXml & """; filename=""" & _NameXml & """" & vbCrLf & vbCrLf
+        StrRequest += GetSuapEnteXml() & vbCrLf
+        FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
         _RequestStream.Write(FileData, 0, FileData.Length)
       End If
       '------------------------------------------ 
       '   scrive la fine della request
       '------------------------------------------ 
-      StrResponse = "--" & _ContentBoudary & "--"
-      FileData = Text.Encoding.UTF8.GetBytes(StrResponse)
+      StrRequest = "--" & _ContentBoundary & "--"
+      FileData = Text.Encoding.UTF8.GetBytes(StrRequest)
       _RequestStream.Write(FileData, 0, FileData.Length)
       '------------------------------------------ 
       '   chiude lo stream
       '------------------------------------------
       _RequestStream.Close()
     End Using
-    Dim StrRequest As String = ""
     Try
       Dim Response As WebResponse = request.GetResponse()
       If Response.ContentType.ToLower().Contains("multipart") Then
@@ -653,19 +644,19 @@ Class MUTAComunicazioneEnte
           Dim iStart As Integer = GetIndexOf(buffer, "<soap:Envelope")
           Dim iEnd As Integer = GetIndexOf(buffer, "</soap:Envelope>")
           If iStart > 0 AndAlso iEnd > iStart Then
-            StrRequest = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soap:envelope>".Length)
+            XmlResponse = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soap:envelope>".Length)
           End If
         ElseIf GetIndexOf(buffer, "<soapenv:Envelope") > 0 Then
           Dim iStart As Integer = GetIndexOf(buffer, "<soapenv:Envelope")
           Dim iEnd As Integer = GetIndexOf(buffer, "</soapenv:Envelope>")
           If iStart > 0 AndAlso iEnd > iStart Then
-            StrRequest = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soapenv:envelope>".Length)
+            XmlResponse = System.Text.Encoding.UTF8.GetString(buffer, iStart, iEnd - iStart + "</soapenv:envelope>".Length)
           End If
         End If
       Else
         Using _ResponseStream As Stream = Response.GetResponseStream()
           Using _StreamReader As New StreamReader(_ResponseStream)
-            StrRequest = _StreamReader.ReadToEnd()
+            XmlResponse = _StreamReader.ReadToEnd()
           End Using
         End Using
       End If
@@ -674,17 +665,16 @@ Class MUTAComunicazioneEnte
       If ex.Response IsNot Nothing Then
         Using ResponseStream As Stream = ex.Response.GetResponseStream()
           Using StreamReader As New StreamReader(ResponseStream)
-            StrRequest = StreamReader.ReadToEnd()
+            XmlResponse = StreamReader.ReadToEnd()
           End Using
         End Using
       End If
-      If StrRequest = "" Then Throw ex
+      If XmlResponse = "" Then Throw ex
     End Try
     '------------------------------------------ 
     '   salva la response per debug
     '------------------------------------------
-    MUTAService.DebugWriteFile(gIstanza.CodicePratica & "_chiusura_response.xml", StrRequest)
-    XmlResponse = StrRequest
+    MUTAService.DebugWriteFile(gIstanza.CodicePratica & "_chiusura_response.xml", XmlResponse)
     Return XmlResponse
   End Function
   '--------------------------------------------------------------------------------------------
