@@ -820,15 +820,15 @@ Class MUTAComunicazioneEnte
     '-----------------------------------------
     '   inserisce informazioni ausiliarie 
     '-----------------------------------------
-    If mTipoCooperazione = "richiesta-integrazione" Then
+    If mTipoCooperazione = gTipoCooperazioneRichiestaIntegrazione Then
       ' Only the three known cooperation types add InformazioniAusiliarie; any other value leaves
       ' the element out.
       data += "      <n1:InformazioniAusiliarie/>"
-    ElseIf mTipoCooperazione = "integrazione-documentale" Then
+    ElseIf mTipoCooperazione = gTipoCooperazioneIntegrazioneDocumentale Then
       ' Only integrazione-documentale carries idIntegrazione, taken from CodiceSospensione and
       ' inserted unescaped.
       data += "      <n1:InformazioniAusiliarie><RichiestaAUA><idIntegrazione>" & mCodiceSospensione & "</idIntegrazione></RichiestaAUA></n1:InformazioniAusiliarie>"
-    ElseIf mTipoCooperazione = "altro" Then
+    ElseIf mTipoCooperazione = gTipoCooperazioneAltro Then
       data += "      <n1:InformazioniAusiliarie/>"
     End If
 

@@ -83,16 +83,16 @@ Module ModSolo1
                     ' Bookmarks are matched ignoring case, and unknown ones are skipped. If a
                     ' bookmark appears more than once, the last row read wins.
                     Select Case oReader("segnalibro").ToString.ToLower
-                        Case "codice_pratica".ToLower
+                        Case gParametroCodicePratica.ToLower
                             gIstanza.OidCodicePratica = oReader("oidist_parametro")
                             gIstanza.CodicePratica = oReader("valoreparametro").ToString
-                        Case "codice_muta".ToLower
+                        Case gParametroCodiceMUTA.ToLower
                             gIstanza.OidCodiceMUTA = oReader("oidist_parametro")
                             gIstanza.CodiceMUTA = oReader("valoreparametro").ToString
-                        Case "codice_integrazione".ToLower
+                        Case gParametroCodiceIntegrazione.ToLower
                             gIstanza.OidCodiceIntegrazione = oReader("oidist_parametro")
                             gIstanza.CodiceIntegrazione = oReader("valoreparametro").ToString
-                        Case "interoperabilita".ToLower
+                        Case gParametroInteroperabilita.ToLower
                             gIstanza.OidInteroperabilita = oReader("oidist_parametro")
                             gIstanza.Interoperabilita = oReader("valoreparametro").ToString
                     End Select
@@ -171,7 +171,7 @@ Module ModSolo1
 
                     ' The representative gets only the PEC address. No address lookup is made for
                     ' it.
-                    gIstanza.LegaleRappresentante.EmailPEC = GetTagSoggetto(oConnection, gIstanza.LegaleRappresentante.OidSoggetto, "Email PEC")
+                    gIstanza.LegaleRappresentante.EmailPEC = GetTagSoggetto(oConnection, gIstanza.LegaleRappresentante.OidSoggetto, gTagEmailPEC)
 
                 End If
 
@@ -194,9 +194,9 @@ Module ModSolo1
 
                     ' Each tag runs its own query on sog_attributo. A missing tag gives an empty
                     ' string.
-                    Soggetto.EmailPEC = GetTagSoggetto(oConnection, Soggetto.OidSoggetto, "Email PEC")
-                    Soggetto.CodiceAOO = GetTagSoggetto(oConnection, Soggetto.OidSoggetto, "Codice AOO")
-                    Soggetto.CodiceAmministrazione = GetTagSoggetto(oConnection, Soggetto.OidSoggetto, "Codice amministrazione")
+                    Soggetto.EmailPEC = GetTagSoggetto(oConnection, Soggetto.OidSoggetto, gTagEmailPEC)
+                    Soggetto.CodiceAOO = GetTagSoggetto(oConnection, Soggetto.OidSoggetto, gTagCodiceAOO)
+                    Soggetto.CodiceAmministrazione = GetTagSoggetto(oConnection, Soggetto.OidSoggetto, gTagCodiceAmministrazione)
 
                     gIstanza.EntiDestinatari(iIndice) = Soggetto
                 Next

@@ -131,7 +131,7 @@ Partial Public Class frmRichiestaDettaglio
                     Exit Function
                 End If
             End If
-            If CStr(CoreFunctions.ComboSelectedItemValue(cboTipoCooperazione)) = "altro" Then
+            If CStr(CoreFunctions.ComboSelectedItemValue(cboTipoCooperazione)) = gTipoCooperazioneAltro Then
                 If GridAllegatiIntegrazione.RowCount = 0 Then
                     If vErrors <> "" Then
                         vErrors &= vbNewLine
@@ -330,8 +330,8 @@ Partial Public Class frmRichiestaDettaglio
                 If oResponseData.IdIntegrazione <> "" Then
                     ' Integration codes are stored only when the response type matches the
                     ' selected communication type.
-                    If vTipoComunicazione = "richiesta-integrazione" OrElse vTipoComunicazione = "altro" Then
-                        If vTipoComunicazione = "altro" Then
+                    If vTipoComunicazione = gTipoCooperazioneRichiestaIntegrazione OrElse vTipoComunicazione = gTipoCooperazioneAltro Then
+                        If vTipoComunicazione = gTipoCooperazioneAltro Then
                             ' For "altro", every "INT" in the code becomes "DOC", for example
                             ' "INT12" becomes "DOC12". GetUltimoCodiceIntegrazione then ignores
                             ' it, so the next type offered does not change.
@@ -348,8 +348,8 @@ Partial Public Class frmRichiestaDettaglio
                     End If
                 End If
                 If oResponseData.IdRispostaIntegrazione <> "" Then
-                    If vTipoComunicazione = "integrazione-documentale" OrElse vTipoComunicazione = "altro" Then
-                        If vTipoComunicazione = "altro" Then
+                    If vTipoComunicazione = gTipoCooperazioneIntegrazioneDocumentale OrElse vTipoComunicazione = gTipoCooperazioneAltro Then
+                        If vTipoComunicazione = gTipoCooperazioneAltro Then
                             ' "RINT" is replaced before any "INT" could match, so "RINT7" becomes
                             ' "DOC7".
                             oResponseData.IdRispostaIntegrazione = oResponseData.IdRispostaIntegrazione.Replace("RINT", "DOC")
@@ -454,11 +454,11 @@ Partial Public Class frmRichiestaDettaglio
         labTipoCooperazione.Text = "Tipo comunicazione:"
         cboTipoCooperazione.Items.Clear()
         If vUltimoCodiceIntegrazione = "" OrElse vUltimoCodiceIntegrazione.StartsWith("RINT") Then
-            cboTipoCooperazione.Items.Add(New ValueDescriptionPair("richiesta-integrazione", "Invio della richiesta di integrazioni con sospensione dei termini"))
+            cboTipoCooperazione.Items.Add(New ValueDescriptionPair(gTipoCooperazioneRichiestaIntegrazione, "Invio della richiesta di integrazioni con sospensione dei termini"))
         Else
-            cboTipoCooperazione.Items.Add(New ValueDescriptionPair("integrazione-documentale", "Invio delle integrazioni ricevute con riattivazione dei termini"))
+            cboTipoCooperazione.Items.Add(New ValueDescriptionPair(gTipoCooperazioneIntegrazioneDocumentale, "Invio delle integrazioni ricevute con riattivazione dei termini"))
         End If
-        cboTipoCooperazione.Items.Add(New ValueDescriptionPair("altro", "Invio di documenti del procedimento, pareri"))
+        cboTipoCooperazione.Items.Add(New ValueDescriptionPair(gTipoCooperazioneAltro, "Invio di documenti del procedimento, pareri"))
         ' The first item is selected by default, so "altro" has to be chosen explicitly.
         cboTipoCooperazione.SelectedIndex = 0
     End Sub
