@@ -1,13 +1,13 @@
 Module ModUtils
 
-#Region "Card Functions"
+#Region "Variabili"
 
     ''' <summary>
     ''' Cache of lowercase extension to MIME type, filled on the first GetFileContentType call.
     ''' </summary>
     Private mContentTypes As New Dictionary(Of String, String)
 
-#End Region 'Card Functions
+#End Region 'Variabili
 
 #Region "Basic Functions"
 
@@ -216,10 +216,10 @@ Module ModUtils
     ''' <summary>Restituisce il Segnalibro di una stringa:
     ''' <para>Stringa      la stringa da cui ricavare il Segnalibro</para>
     ''' <para>MaxLength    Il numero massimo Lunghezza del Segnalibro, default mette liscivata</para>
-    ''' <para>StartWIthNumber Se consente di iniziare con una cifra, default NO</para></summary>
+    ''' <para>StartWithNumber Se consente di iniziare con una cifra, default NO</para></summary>
     Function GetSegnalibro(ByVal Stringa As String, Optional ByVal MaxLength As Integer = 0, Optional ByVal StartWithNumber As Boolean = False) As String
         Dim s As String, sRet As String
-        Dim i As Integer, c As String, nPos As Integer, sTmp As String
+        Dim i As Integer, c As String, nPos As Integer
 
         sRet = ""
         s = ""
@@ -344,12 +344,8 @@ Module ModUtils
     End Function
 
     Function GetStringBase64(ByVal Testo As String) As String
-        Dim sRet As String
-
         ' The text is encoded as UTF-8 before Base64; for example "AUA" gives "QVVB".
-        sRet = Convert.ToBase64String(System.Text.UTF8Encoding.UTF8.GetBytes(Testo))
-
-        Return sRet
+        Return Convert.ToBase64String(System.Text.UTF8Encoding.UTF8.GetBytes(Testo))
     End Function
     ''' <summary>Legge il file e ne restituisce l'array di bytes</summary>
     Function GetFileByteArray(FileName As String) As Byte()

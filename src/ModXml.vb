@@ -5,7 +5,6 @@ Module ModXml
 
     ''' <summary>Restituisce l'XmlDocument inizializzato assieme al nodo root</summary>
     Function XML_GetDocument(ByVal XmlToLoad As String) As XmlDocument
-        Dim oRet As XmlDocument = Nothing
         Dim oDocument As XmlDocument
 
         oDocument = New XmlDocument()
@@ -14,14 +13,11 @@ Module ModXml
         oDocument.XmlResolver = Nothing
         oDocument.LoadXml(XmlToLoad)
 
-        oRet = oDocument
-
-        Return oRet
+        Return oDocument
     End Function
 
     ''' <summary>Crea una nuova istanza di XmlDocument</summary>
     Public Function XML_NewDocument() As XmlDocument
-        Dim oRet As XmlDocument = Nothing
         Dim oDeclaration As XmlDeclaration
         Dim oDocument As XmlDocument
 
@@ -30,9 +26,8 @@ Module ModXml
         ' 1.0 only. It must stay the first child, added before the root element.
         oDeclaration = oDocument.CreateXmlDeclaration("1.0", Nothing, Nothing)
         oDocument.AppendChild(oDeclaration)
-        oRet = oDocument
 
-        Return oRet
+        Return oDocument
     End Function
 
     ''' <summary>Restituisce l'attributo Attributename in ParentNode se presente</summary>
@@ -90,7 +85,6 @@ Module ModXml
     ''' <para> Se Prefix = "", non ne viene applicato nessuno, allora verrà creato il nodo così: &lt; NodeName > NodeText &lt;/ NodeName > )</para>
     ''' </summary>
     Public Function XML_AddNodeWithNamespace(ByVal oDocument As XmlDocument, ByVal oParentNode As XmlNode, ByVal Prefix As String, ByVal NameSpaceUri As String, ByVal NodeName As String, Optional ByVal NodeText As String = "") As XmlElement
-        Dim oRet As XmlElement = Nothing
         Dim oChild As XmlElement, oText As XmlText
 
         oChild = oDocument.CreateElement(Prefix, NodeName, NameSpaceUri)
@@ -102,9 +96,7 @@ Module ModXml
             oChild.AppendChild(oText)
         End If
 
-        oRet = oChild
-
-        Return oRet
+        Return oChild
     End Function
 
 
