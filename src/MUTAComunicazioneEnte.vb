@@ -90,7 +90,7 @@ Class MUTAComunicazioneEnte
     Dim EsitoResponse As New ModDeclare.TipoRisposta
 
     Dim doc As XmlDocument = XML_GetDocument(ResponseFromServer)
-    If doc Is Nothing = False Then
+    If doc IsNot Nothing Then
       Dim envelope As XmlElement = doc.DocumentElement
       If XML_GetNodeName(envelope).ToLower() = "envelope" AndAlso envelope.ChildNodes.Count <> 0 Then
         Dim body As XmlElement = XML_GetNode(envelope, "body")

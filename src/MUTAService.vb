@@ -172,7 +172,7 @@ Public Class MUTAService
         Dim ErrLevel As String = ""
         Dim ErrMessage As String = ""
         Dim sXML As String = ""
-        Dim oXMLNode As XmlDocument = Nothing
+        Dim oXMLDocument As XmlDocument = Nothing
 
         ControllaRisultato = False
 
@@ -191,15 +191,15 @@ Public Class MUTAService
             End Try
 
             Try
-                oXMLNode = New XmlDocument()
-                oXMLNode.LoadXml(sXML)
+                oXMLDocument = New XmlDocument()
+                oXMLDocument.LoadXml(sXML)
             Catch ex As Exception
                 MostraErrore("La risposta del Servizio MUTA non è nel formato atteso (JSON).", CalledFunction, MessageBoxIcon.Exclamation)
                 ControllaRisultato = False
                 Exit Function
             End Try
 
-            For Each oRootNode As XmlElement In oXMLNode.DocumentElement.ChildNodes
+            For Each oRootNode As XmlElement In oXMLDocument.DocumentElement.ChildNodes
                 Select Case oRootNode.Name.ToLower
                     Case "error"
                         ErrLevel = oRootNode.InnerText
@@ -275,8 +275,8 @@ Public Class MUTAService
             If gDebugMode Then
                 Dim sPath As String = DebugLogPath()
                 If My.Computer.FileSystem.FileExists(SourceFileName) Then
-                    Dim ASFileName As String = My.Computer.FileSystem.CombinePath(sPath, CoreFunctions.GetFileName(DestinationFileName, False))
-                    My.Computer.FileSystem.CopyFile(SourceFileName, ASFileName, True)
+                    Dim LogFileName As String = My.Computer.FileSystem.CombinePath(sPath, CoreFunctions.GetFileName(DestinationFileName, False))
+                    My.Computer.FileSystem.CopyFile(SourceFileName, LogFileName, True)
                 End If
             End If
         Catch ex As Exception
@@ -288,12 +288,12 @@ Public Class MUTAService
         Try
             If gDebugMode Then
                 Dim sPath As String = DebugLogPath()
-                Dim ASFileName As String = My.Computer.FileSystem.CombinePath(sPath, FileName)
+                Dim LogFileName As String = My.Computer.FileSystem.CombinePath(sPath, FileName)
                 ' Each write replaces the previous log file of the same name.
-                If My.Computer.FileSystem.FileExists(ASFileName) Then
-                    My.Computer.FileSystem.DeleteFile(ASFileName)
+                If My.Computer.FileSystem.FileExists(LogFileName) Then
+                    My.Computer.FileSystem.DeleteFile(LogFileName)
                 End If
-                Using oWriter As New StreamWriter(ASFileName)
+                Using oWriter As New StreamWriter(LogFileName)
                     Call oWriter.Write(Value)
                     Call oWriter.Close()
                 End Using

@@ -427,20 +427,20 @@ Partial Public Class frmRichiestaDettaglio
     ''' RINT3" it returns "RINT3"; with no matching code it returns "".
     ''' </summary>
     Private Function GetUltimoCodiceIntegrazione() As String
-        Dim vExitStatus As String = ""
+        Dim vUltimoCodice As String = ""
 
         If gIstanza.CodiceIntegrazione <> "" Then
             Dim vCodici As String() = gIstanza.CodiceIntegrazione.Split(","c)
             For i As Integer = vCodici.Count - 1 To 0 Step -1
                 ' "RINT" does not start with "INT", so both tests are needed.
                 If vCodici(i).Trim.ToUpper.StartsWith("INT") Or vCodici(i).Trim.ToUpper.StartsWith("RINT") Then
-                    vExitStatus = vCodici(i).Trim
+                    vUltimoCodice = vCodici(i).Trim
                     Exit For
                 End If
             Next
         End If
 
-        Return vExitStatus
+        Return vUltimoCodice
     End Function
 
     ''' <summary>

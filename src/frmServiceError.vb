@@ -113,10 +113,10 @@ Public Class frmServiceError
 
         Larghezza = Me.Panel1.Width
 
-        Dim LarghezzaMessagiEsito As Integer = Me.labError2.Left + Me.labError2.Width + 12
+        Dim LarghezzaMessaggiEsito As Integer = Me.labError2.Left + Me.labError2.Width + 12
         Dim LarghezzaDettaglio As Integer = Me.labError4.Left + Me.labError4.Width + 12
 
-        Larghezza = CInt(IIf(Larghezza > LarghezzaMessagiEsito, Larghezza, LarghezzaMessagiEsito))
+        Larghezza = CInt(IIf(Larghezza > LarghezzaMessaggiEsito, Larghezza, LarghezzaMessaggiEsito))
         Larghezza = CInt(IIf(Larghezza > LarghezzaDettaglio, Larghezza, LarghezzaDettaglio))
 
         Me.Panel1.Width = Larghezza
